@@ -1,5 +1,8 @@
 Imports System.Reflection
 
+' Every test works on the shared module FL3DCom, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Test helper: answers every modal MsgBox or dialog that a test's action shows (as a user would
 ''' press a button) and keeps the texts they showed.
