@@ -49,7 +49,8 @@ Public Module FL3DCom
     Public Tfp() As Single
 
     '----- 作画 -----
-    Public KE1, KE2, NSdraw, KrearTreat, KnumSize, KnumSb As Integer
+    Public KE1, KE2, NSdraw, KnumSize, KnumSb As Integer
+    Public KrearTreat As Integer = 1
     Public KE3DCut(3), KsurfPoint(8) As Integer
     Public KdrawElem(), KEorder(), KSorder(), KinnerLine(), KAppPoint() As Integer
     Public KSelem(,), KAppSide(,) As Integer

@@ -324,7 +324,7 @@ Public Class FL3DDat9
         ' Sized to the merged node count, but only the first Npoint1 entries are filled below.
         ' Added nodes start with zero initial values.
         ReDim FL3DCom.TempInit(FL3DCom.Npoint)
-        ReDim FL3DCom.Vinit(FL3DCom.Npoint, 3)
+        ReDim FL3DCom.Vinit(FL3DCom.Npoint, FL3DCom.Ndim)
         '
         '  固定点データをコピーする
         '

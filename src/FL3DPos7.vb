@@ -1384,8 +1384,8 @@ Public Class FL3DPos7
 
     Private Sub FL3DPos7_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Vx As Single
-        ' Arrays are sized to Npoint and index 0 is unused. Tfp must be sized before CfileInp0U
-        ' fills it.
+        ' Arrays are sized to Npoint and index 0 is unused. Tfp must be sized before CfileInp2
+        ' fills it with the time mesh Ktime chosen in FL3DPos5.
         ReDim Xmodel2(Npoint), Ymodel2(Npoint), Zmodel2(Npoint)
         ReDim Xscreen2(Npoint), Yscreen2(Npoint)
         ReDim Xview2(Npoint), Yview2(Npoint), Zview2(Npoint)
@@ -1400,8 +1400,7 @@ Public Class FL3DPos7
         End If
         TimeWait = 1.0
         TextBox7.Text = Str(TimeWait)
-        Ktime = 0
-        CfileInp0U(Fy)
+        CfileInp2(Ktime, Fy)
         Label1.Text = Title
         KrearTreat = 1
         KcomSide = 1

@@ -903,7 +903,7 @@ Public Class FL3DPos8
                                     ' and puts it on a plane through the surface point. The unit
                                     ' direction of that tangential part, scaled by shear·area, is
                                     ' added to the force. If the tangential velocity is zero, the
-                                    ' unit direction is undefined.
+                                    ' unit direction is undefined and nothing is added.
                                     Call VelGet(ke, ks, xiGaf, Vrpf)
                                     '表面直下速度（全体座標系）
                                     Psurf(1) = XG(itm)
@@ -926,10 +926,12 @@ Public Class FL3DPos8
                                     Next ick
                                     xabs = System.Math.Sqrt(xabs)
                                     '粘性によるトルク、作用力
+                                    If xabs > 0.0# Then
                                     For ick = 1 To 3
                                         Vdy(ick) = Vdy(ick) / xabs
                                         force(ick) = force(ick) + Fric * Vdy(ick)
                                     Next ick
+                                    End If
                                 End If
                             Next isu
                         Next inf

@@ -307,7 +307,7 @@ Public Class FL3DPost
             ' The rounded file is written to a buffer in DirOpen and then copied over the chosen
             ' name. The save dialog proposes Fy itself, and Fy must stay readable while it is
             ' rewritten.
-            str2 = DirOpen & "ResFileBuf.dat"
+            str2 = DirOpen & "\ResFileBuf.dat"
 
             ' The writer must match the layout that was scanned, so Mstat chooses between the
             ' steady and transient formats.
@@ -445,7 +445,7 @@ Public Class FL3DPost
         If KfileOK > 0 Then
             ' The buffer is used for the same reason as in ResDataTreat, because the dialog
             ' proposes Fy as the target.
-            str2 = DirOpen & "ResFileBuf.dat"
+            str2 = DirOpen & "\ResFileBuf.dat"
             ResFileMake2U(Fy, str2, Itmp, Jtmp)
 
             If System.IO.File.Exists(fx) Then
