@@ -1,24 +1,61 @@
+Imports System.Reflection
+
 Public Class MenuTests
-    Private Shared Function TempDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "fl3d-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(d)
-        Return d
+    Private Shared ReadOnly Settings() As String = {"FL3DPara.tmp", "FL3DParaT.tmp", "FL3DOpt.tmp", "FL3DUseFile.tmp"}
+
+    ' The menu keeps its settings beside the program, as it does at a user's first start.
+    Private Shared Function StartMenu() As FL3DMenu
+        Dim menu As New FL3DMenu()
+        menu.Show()
+        Return menu
+    End Function
+
+    ' FL3DCal4.ParaInp, the solver's reader of an AI parameter file: kh = -1 means no usable sets.
+    Private Shared Function ParaInp(ByVal f As String) As Integer
+        Dim args() As Object = {f, 0}
+        GetType(FL3DCal4).GetMethod("ParaInp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New FL3DCal4(), args)
+        Return CInt(args(1))
     End Function
 
     <Fact>
-    Public Sub OptionsAreKeptAcrossARestart()
-        FL3DCom.DirOpen = TempDir()
-        FL3DCom.Koption(1) = 0 : FL3DCom.Koption(2) = 1 : FL3DCom.Koption(3) = 0
-        FL3DCom.Kscreen = 1 : FL3DCom.KcomSide = 1
-        FL3DCom.OptFileOut()
-        For j = 1 To 3
-            FL3DCom.Koption(j) = 1
+    Public Sub FirstStartInAnEmptyFolderWritesTheAIFilesAndEmptyRecentList()
+        For Each f In Settings
+            File.Delete(Path.Combine(Application.StartupPath, f))
         Next
-        FL3DCom.Kscreen = 0 : FL3DCom.KcomSide = 0
-        FL3DCom.OptFileIn()
-        Assert.Equal({0, 1, 0}, {FL3DCom.Koption(1), FL3DCom.Koption(2), FL3DCom.Koption(3)})
-        Assert.Equal(1, FL3DCom.Kscreen)
-        Assert.Equal(1, FL3DCom.KcomSide)
+        Dim menu = StartMenu()
+        Assert.True(menu.MenuOpt1.Checked And menu.MenuOpt2.Checked And menu.MenuOpt3.Checked)
+        Assert.False(menu.UseFileA1.Enabled)
+        Assert.Equal(0, ParaInp(FL3DCom.Fpara(1)))
+        Assert.Equal(7, FL3DCom.NparaSet)
+        Assert.Equal(0.07046015F, FL3DCom.ParaSet(1, 1))
+        Assert.Equal(0, ParaInp(FL3DCom.Fpara(2)))
+        Assert.Equal(1897.941F, FL3DCom.ParaSet(7, 3))
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AIInitialisationWithAndWithoutPresetSets()
+        Dim menu = StartMenu()
+        menu.MenuItem5.PerformClick()
+        Assert.Equal(-1, ParaInp(FL3DCom.Fpara(1)))
+        Assert.Equal(-1, ParaInp(FL3DCom.Fpara(2)))
+        menu.MenuItem6.PerformClick()
+        Assert.Equal(0, ParaInp(FL3DCom.Fpara(1)))
+        Assert.Equal(6.501607F, FL3DCom.ParaSet(1, 6))
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub OptionsAreKeptAcrossARestart()
+        Dim menu = StartMenu()
+        Dim before As Boolean = menu.MenuOpt1.Checked
+        menu.MenuOpt1.PerformClick()
+        menu.Close()
+        menu = StartMenu()
+        Assert.Equal(Not before, menu.MenuOpt1.Checked)
+        Assert.Equal(If(before, 0, 1), FL3DCom.Koption(1))
+        menu.MenuOpt1.PerformClick()
+        menu.Close()
     End Sub
 
     <Fact>
