@@ -80,7 +80,7 @@ Public Class CalcTests
     ''' データファイルを書き、メニューと同じく Mstat/Kreverse を設定して FL3DCalc の「設定」で計算する
     ''' 結果ファイルの行（結果ファイルがなければ Nothing）、msgs に表示されたメッセージ
     Private Shared msgs As List(Of String)
-    Private Shared Function RunCalc(mstat As Integer, krev As Integer, conds As Dictionary(Of String, String)) As String()
+    Friend Shared Function RunCalc(mstat As Integer, krev As Integer, conds As Dictionary(Of String, String)) As String()
         Dim dir = Path.Combine(Path.GetTempPath(), "calc" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         FL3DCom.DirOpen = dir : FL3DCom.Cr = vbCrLf
@@ -105,7 +105,7 @@ Public Class CalcTests
         Return File.ReadAllLines(fy)
     End Function
 
-    Private Shared Function Nodes(lines() As String, start As Integer) As List(Of Double())
+    Friend Shared Function Nodes(lines() As String, start As Integer) As List(Of Double())
         Dim res As New List(Of Double())
         Dim i = start + 2
         Do While i < lines.Length AndAlso Not lines(i).StartsWith("＊") AndAlso Not lines(i).StartsWith("-")

@@ -1,0 +1,61 @@
+Public Class MergeTests
+    Private Shared Function TempDir() As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "fl3d-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub TwoMeshesSharingAFaceMergeWithTheSharedNodesOnce()
+        Dim dir = TempDir()
+        Dim fbase = Path.Combine(dir, "a.dat"), fadd = Path.Combine(dir, "b.dat")
+        CalcTests.BuildDuct(1, 1, 1, 1, 1, 1)
+        FL3DCom.InitDataV = 1
+        FL3DCom.Vinit(1, 4) = 0.5F
+        FL3DCom.DfileOutputU(fbase)
+        For n = 1 To FL3DCom.Npoint
+            FL3DCom.Zdata(n) += 1
+        Next
+        FL3DCom.NboundS = 0 : FL3DCom.NboundSb = 0
+        FL3DCom.DfileOutputU(fadd)
+
+        Dim f As New FL3DDat9()
+        f.Show()
+        f.TextBox1.Text = fbase
+        f.TextBox2.Text = fadd
+        Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
+        Assert.Equal("合成構造を解析用データファイルへ出力しますか？", seen.Single())
+        Assert.Equal(2, FL3DCom.Nelem)
+        Assert.Equal(32, FL3DCom.Npoint)
+        Dim shared13 = Enumerable.Range(13, 8).Select(Function(j) FL3DCom.NNelem(1, j))
+        Dim shared1 = Enumerable.Range(1, 8).Select(Function(j) FL3DCom.NNelem(2, j))
+        Assert.Equal(shared13.OrderBy(Function(n) n), shared1.OrderBy(Function(n) n))
+        Assert.Equal(2, FL3DCom.NboundS)
+        Assert.Equal({1, 2}, {FL3DCom.KsurfRest(1, 1), FL3DCom.KsurfRest(1, 2)})
+        Assert.Equal(1.0F, FL3DCom.VfixS(1, 3))
+        Assert.Equal(0.5F, FL3DCom.Vinit(1, 4))
+        Assert.Equal(1, FL3DCom.KdataChange)
+    End Sub
+
+    <Fact>
+    Public Sub InletNodesTakeTheValuesOfASteadyResult()
+        CalcTests.BuildDuct(1, 1, 2, 1, 1, 2, 10)
+        Dim lines = CalcTests.RunCalc(0, 0, New Dictionary(Of String, String))
+        Dim v = CalcTests.Nodes(lines, Array.IndexOf(lines, "＊＊ 速度・圧力等の出力 ＊＊"))
+        Dim f As New FL3DDat4()
+        f.Show()
+        Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
+        Assert.Equal("新しい構造データをファイルへ出力しますか？", seen.Single())
+        Assert.Equal(8, FL3DCom.NboundP)
+        For i = 1 To 8
+            Dim n = FL3DCom.NrestP(i)
+            Assert.Equal(0.0F, FL3DCom.Zdata(n))
+            For k = 1 To 4
+                Assert.Equal(1, FL3DCom.JfixP(i, k))
+                Assert.Equal(CSng(v(n - 1)(k)), FL3DCom.VfixP(i, k), 4)
+            Next
+        Next
+        Assert.Equal(1, FL3DCom.NboundS)
+        Assert.Equal(1, FL3DCom.KsurfRest(1, 2))
+    End Sub
+End Class
