@@ -73,7 +73,7 @@ Public Class FileTests
     Public Sub SavedModelReadsBackAsTheSameModel()
         Dim d As String = TempDir()
         Dim fx As String = Path.Combine(d, "model.dat")
-        FL3DCom.DirOpen = Path.Combine(d, "prog")
+        FL3DCom.DirOpen = Directory.CreateDirectory(Path.Combine(d, "prog")).FullName
         FL3DCom.UFileA = {"", "a.dat", "b.dat", fx, "c.dat", "d.dat", "e.dat"}
         MakeModel()
         Dim saved = ModelValues()
@@ -102,7 +102,7 @@ Public Class FileTests
     Public Sub SecondSaveWithBackupOptionKeepsTheOldFile()
         Dim d As String = TempDir()
         Dim fx As String = Path.Combine(d, "model.dat")
-        FL3DCom.DirOpen = Path.Combine(d, "prog")
+        FL3DCom.DirOpen = Directory.CreateDirectory(Path.Combine(d, "prog")).FullName
         MakeModel()
         FL3DCom.Fm = fx : FL3DCom.Koption(1) = 1
         Assert.Empty(RunAnalDat6(1))
