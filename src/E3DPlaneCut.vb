@@ -39,7 +39,7 @@ Public Class E3DPlaneCut
 
     Private Sub CenterDisp()
         Dim k As Integer = AxisNo()
-        TextBox1.Text = LTrim(Str(0.5 * (Pmin(k) + Pmax(k))))
+        TextBox1.Text = LTrim(Str(CSng(0.5 * (Pmin(k) + Pmax(k)))))
     End Sub
 
     Private Function AxisNo() As Integer

@@ -150,6 +150,7 @@ Public Class FL3DDraw
     Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         '面切断設定ボタンのクリック時の処理
         Dim hE3DPlaneCut As New E3DPlaneCut
+        AddHandler hE3DPlaneCut.FormClosed, AddressOf FL3DDraw_Activated   'Mono では閉じた後に Activated が起きない
         hE3DPlaneCut.Show()
     End Sub
 
@@ -319,6 +320,9 @@ Public Class FL3DDraw
         '図形描画範囲上でマウスボタンを押すイベントを処理
         Select Case e.Button
             Case Windows.Forms.MouseButtons.Left
+                'Mono では子画面を閉じた後にキーイベントが届かないことがあるため、押下時の修飾キーで判定
+                If (Control.ModifierKeys And Keys.Shift) = Keys.Shift Then KeyShift = 1 Else KeyShift = 0
+                If (Control.ModifierKeys And Keys.Control) = Keys.Control Then KeyCtrl = 1 Else KeyCtrl = 0
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xmb = e.X
                     Ymb = e.Y
@@ -840,6 +844,7 @@ Public Class FL3DDraw
         '境界条件入力画面を開く
         hDraw2 = New FL3DDraw2
         hDraw2.Text = BoundKindText()
+        AddHandler hDraw2.FormClosed, AddressOf FL3DDraw_Activated   'Mono では閉じた後に Activated が起きない
         hDraw2.Show()
     End Sub
 

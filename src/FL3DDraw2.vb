@@ -1591,6 +1591,7 @@ Public Class FL3DDraw2
     '
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         '
+        DataGrid1.EndEdit()   'Mono では編集中のセルがボタンのクリックで確定しないことがある
         If IncVisc = 0 Then
             ' With KDrawDatMod = 0 the grid rows edit the entries of the picked face. Otherwise
             ' the single value in row 0 goes to every flagged point or side. KmouseDset 3 is flux

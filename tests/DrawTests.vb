@@ -112,6 +112,32 @@ Public Class DrawTests
     End Sub
 
     <Fact>
+    Public Sub PlaneCutAndFlaggedValueTakeEffectWhenTheirWindowsClose()
+        ' Mono では Activated が起きないので、子画面を閉じた時点で作画が作り直されること
+        BuildRow(3)
+        Dim f As New FL3DDraw()
+        f.Show()
+        CType(Ctl(f, "Button9"), Button).PerformClick()                       ' 面切断設定
+        Dim c = Application.OpenForms.OfType(Of E3DPlaneCut)().Last()
+        Ctl(c, "TextBox1").Text = "1.2"
+        CType(Ctl(c, "Button1"), Button).PerformClick()
+        Assert.Equal(0, FL3DCom.KE3DCut(1))
+        Assert.All(FL3DCom.KEorder.Skip(1).Take(FL3DCom.NSdraw), Sub(k) Assert.True(k >= 2))
+        ' 温度固定の節点：編集中のセルの値も「設定」で格納される
+        CType(Ctl(f, "RadioButton5"), RadioButton).PerformClick()
+        FL3DCom.KAppPoint(1) = 1 : FL3DCom.KDrawDatMod = 1
+        CallPriv(f, "Draw2Open")
+        Dim d2 = CType(Field(f, "hDraw2"), FL3DDraw2)
+        Dim g = CType(Ctl(d2, "DataGrid1"), DataGridView)
+        g.Focus() : g.CurrentCell = g.Rows(0).Cells(0) : g.BeginEdit(True)
+        g.EditingControl.Text = "80"
+        ModalAnswer.Run(DialogResult.OK, Sub() CType(Ctl(d2, "Button1"), Button).PerformClick())
+        Assert.Equal(1, FL3DCom.NBtempP) : Assert.Equal(80.0F, FL3DCom.TempFixP(1))
+        Assert.Equal(0, FL3DCom.KmouseDchange)
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub DuplicateNodesKeepNewestInOrder()
         FL3DCom.Ndim = 4 : FL3DCom.NboundP = 3
         ReDim FL3DCom.NrestP(3), FL3DCom.JfixP(3, 4), FL3DCom.VfixP(3, 4)
