@@ -1412,9 +1412,9 @@ Public Class FL3DPos7
         If DistFactor = 0.0# Then
             DistFactor = 3.0#
             HFactor = 2.0#
-            DispFactor = 1.0#
-            Carrow = 1.0#
         End If
+        DispFactor = 1.0#                   'フォームの変数なので毎回設定（後の表示で0のままにしない）
+        Carrow = 1.0#
         LineWidth = 2
         ParamDisp()
         ' History slots 0..8, with element flags indexed by element number.

@@ -222,6 +222,7 @@ Public Class PostTests
             Btn(Assert.Single(opened.OfType(Of FL3DPos5)()), "Button1").PerformClick()
             Dim view As Form = If(kind = 6, CType(Application.OpenForms.OfType(Of FL3DPos8)().Single(), Form), Application.OpenForms.OfType(Of FL3DPos7)().Single())
             Assert.Equal(If(kind = 2, 0, 2), FL3DCom.Ktime)
+            If kind <> 6 Then Assert.Equal("1", view.Controls.Find("TextBox5", True)(0).Text)   ' 前の表示の後でもベクトルの長さ係数は1
             view.Close()
         Next
         RunPost(3, DialogResult.OK, opened)
