@@ -2293,6 +2293,7 @@ out:    KdataChange = 1
     '***********************************************************
     Private Sub DataGrid1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid1.MouseUp
         ' Mouse edits count as changes too, because Button1 stores only when Kchange is set.
+        DataGrid1.Focus()       ' Mono: a click on the grid leaves the focus on the button last used
         KdataChange = 1
         Kchange = 1
     End Sub

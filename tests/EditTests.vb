@@ -126,6 +126,22 @@ Public Class EditTests
         Next
     End Sub
 
+    ' Under Mono a click on the grid does not take the focus from the button last pressed, so
+    ' typing after 設定 went nowhere until the grid's MouseUp focused it.
+    <Fact>
+    Public Sub ClickOnStageGridTakesTheKeyboard()
+        Mesh(1)
+        FL3DCom.Koption(2) = 1
+        Dim f2 As New FL3DDat2
+        f2.Show()
+        C(f2, "Button1").Focus()
+        Application.DoEvents()
+        GetType(FL3DDat2).GetMethod("DataGrid1_MouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f2, {Nothing, Nothing})
+        Application.DoEvents()
+        Assert.True(C(f2, "DataGrid1").Focused)
+        CloseAll()
+    End Sub
+
     <Fact>
     Public Sub MoveTurnsAboutTheOriginThenShifts()
         Mesh(1)
