@@ -73,16 +73,11 @@ Public Class CalcTests
         Return axisNode
     End Function
 
-    Private Shared Function Ctl(f As Form, name As String) As Control
-        Return f.Controls.Find(name, True)(0)
-    End Function
-
     ''' データファイルを書き、メニューと同じく Mstat/Kreverse を設定して FL3DCalc の「設定」で計算する
     ''' 結果ファイルの行（結果ファイルがなければ Nothing）、msgs に表示されたメッセージ
     Private Shared msgs As List(Of String)
     Friend Shared Function RunCalc(mstat As Integer, krev As Integer, conds As Dictionary(Of String, String)) As String()
-        Dim dir = Path.Combine(Path.GetTempPath(), "calc" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
+        Dim dir = TempDir()
         FL3DCom.DirOpen = dir : FL3DCom.Cr = vbCrLf
         FL3DCom.Fpara(1) = Path.Combine(dir, "FL3DPara.tmp") : FL3DCom.Fpara(2) = Path.Combine(dir, "FL3DParaT.tmp")
         FL3DCom.Fm = Path.Combine(dir, "duct.dat")
@@ -169,8 +164,7 @@ Public Class CalcTests
     Public Sub BoxVolumeIsExact()
         BuildDuct(2, 1, 1, 2, 3, 4)
         FL3DCom.Rou = 1000
-        Dim dir = Path.Combine(Path.GetTempPath(), "calc" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
+        Dim dir = TempDir()
         FL3DCom.Fm = Path.Combine(dir, "box.dat")
         FL3DCom.DfileOutputU(FL3DCom.Fm)
         Dim fv As New FL3DVol()

@@ -48,10 +48,6 @@ Public Class DrawTests
         Return args
     End Function
 
-    Private Shared Function Ctl(f As Form, name As String) As Control
-        Return f.Controls.Find(name, True)(0)
-    End Function
-
     Private Shared Function Field(obj As Object, name As String) As Object
         Return obj.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj)
     End Function

@@ -7,12 +7,6 @@ Public Class EditTests
         -1, 0, -1, -1, -1, 0, 1, -1, 0, 1, 1, 0, -1, 1, 0, -1, -1, 1, 0, -1, 1, 1, -1, 1, 1, 0, 1, 1, 1, 1, 0, 1, 1,
         -1, 1, 1, -1, 0, 1}
 
-    Private Shared Function TempDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "fl3d-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(d)
-        Return d
-    End Function
-
     ' ne unit cubes in a row along X (element e spans x = e-1 to e), shared nodes numbered once,
     ' viscous, no boundary entries.
     Private Shared Sub Mesh(ByVal ne As Integer)

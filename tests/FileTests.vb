@@ -1,10 +1,4 @@
 Public Class FileTests
-    Private Shared Function TempDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "fl3d-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(d)
-        Return d
-    End Function
-
     ' One 20-node hexahedron with an entry in every table and values that a short text would not
     ' keep exactly.
     Private Shared Sub MakeModel()

@@ -1,10 +1,4 @@
 Public Class MergeTests
-    Private Shared Function TempDir() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "fl3d-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(d)
-        Return d
-    End Function
-
     <Fact>
     Public Sub TwoMeshesSharingAFaceMergeWithTheSharedNodesOnce()
         Dim dir = TempDir()

@@ -4,14 +4,13 @@ Imports Flow3DLiq
 Public Class PostTests
 
     Private Shared Function Btn(f As Form, name As String) As Button
-        Return CType(f.Controls.Find(name, True)(0), Button)
+        Return CType(Ctl(f, name), Button)
     End Function
 
     ''' 直管（1×1断面、2要素）、データファイルと結果ファイル（計算部の書式）を作業フォルダへ
     Private Shared Sub Prepare(mstat As Integer, Optional p0 As Single = -1)
         CalcTests.BuildDuct(1, 1, 2, 1, 1, 2)
-        Dim dir = Path.Combine(Path.GetTempPath(), "post" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(dir)
+        Dim dir = TempDir()
         FL3DCom.DirOpen = dir : FL3DCom.Cr = vbCrLf : FL3DCom.Kscreen = 1 : FL3DCom.DistFactor = 0
         FL3DCom.KE3DCut(1) = 0 : FL3DCom.KmouseDchange = 0 : FL3DCom.KDrawDatMod = 0
         FL3DCom.Fm = Path.Combine(dir, "duct.dat") : FL3DCom.Fy = Path.Combine(dir, "duct.rep")
