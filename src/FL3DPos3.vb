@@ -540,6 +540,7 @@ Public Class FL3DPos3
 
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         Dim fcut As New E3DPlaneCut()
+        AddHandler fcut.FormClosed, AddressOf FL3DPos3_Activated   'Mono では閉じた後に Activated が起きない
         fcut.Show()
     End Sub
 

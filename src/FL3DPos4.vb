@@ -2138,6 +2138,7 @@ Public Class FL3DPos4
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click              '面切断
 
         Dim mycloseE As New E3DPlaneCut()
+        AddHandler mycloseE.FormClosed, AddressOf FL3DPos4_Activated   'Mono では閉じた後に Activated が起きない
         mycloseE.Show()
 
 

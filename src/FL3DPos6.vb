@@ -386,6 +386,7 @@ Public Class FL3DPos6
 
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         Dim fcut As New E3DPlaneCut()
+        AddHandler fcut.FormClosed, AddressOf FL3DPos6_Activated   'Mono では閉じた後に Activated が起きない
         fcut.Show()
     End Sub
 

@@ -1120,6 +1120,7 @@ Public Class FL3DPos7
 
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         Dim FP3Dcut As New E3DPlaneCut()
+        AddHandler FP3Dcut.FormClosed, AddressOf FL3DPos7_Activated   'Mono では閉じた後に Activated が起きない
         FP3Dcut.Show()
     End Sub
 

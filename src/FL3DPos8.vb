@@ -224,6 +224,7 @@ Public Class FL3DPos8
         '面切断設定ボタンのクリック時の処理
 
         Dim hE3DPlaneCut As New E3DPlaneCut
+        AddHandler hE3DPlaneCut.FormClosed, AddressOf FL3DPos8_Activated   'Mono では閉じた後に Activated が起きない
         hE3DPlaneCut.Show()
 
     End Sub
