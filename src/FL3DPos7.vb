@@ -123,32 +123,6 @@ Public Class FL3DPos7
         Next K
     End Sub
 
-    Private Sub CfileInp0U(ByVal fxx As String)
-        '時間メッシュ番号０に対する流速ファイルの入力（全ノード）
-        Dim K1, L1 As Integer
-        Dim Fh1 As IO.StreamReader = New IO.StreamReader(fxx)
-        Dim Data0() As String
-        ' The file must contain this header line, because the loop has no other exit. The fields
-        ' after it are the step number and then the time.
-        Do
-            Data0 = Fh1.ReadLine.Split(",")
-        Loop Until Data0(0) = "＜時間メッシュ番号、時間＞"
-        TimeAnal = CSng(Data0(2))
-        ' Two lines lie between the header and the first node row.
-        Fh1.ReadLine()
-        Fh1.ReadLine()
-        For K1 = 1 To Npoint
-            ' Node K1 owns three consecutive slots: node 1 uses Tfp(1..3) and node 2 uses
-            ' Tfp(4..6). Tfp(0) is never written. Rows must appear in node order 1 to Npoint.
-            L1 = 3 * K1 - 2
-            Data0 = Fh1.ReadLine.Split(",")
-            Tfp(L1) = CSng(Data0(1))              'X成分
-            Tfp(L1 + 1) = CSng(Data0(2))              'Y成分
-            Tfp(L1 + 2) = CSng(Data0(3))              'Z成分
-        Next K1
-        Fh1.Close()
-    End Sub
-
     ''' <summary>
     ''' Opens a new reader each call, so the search always starts at the top of the file and takes
     ''' longer for later steps.

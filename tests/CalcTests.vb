@@ -197,4 +197,13 @@ Public Class CalcTests
         Assert.All(nd.Skip(1), Sub(k) Assert.Equal(2.0, FL3DCom.XE(k)))
     End Sub
 
+    <Fact>
+    Public Sub ViscosityFormulaFourDependsOnTemperatureOnly()
+        FL3DCom.Kvisc = 4
+        FL3DCom.Avisc(0) = 2 : FL3DCom.Avisc(1) = 0.1 : FL3DCom.Avisc(2) = 0.01
+        Dim eta As Double = 1
+        FL3DCom.ViscEqua(eta, 5, 10)
+        Assert.Equal(4.0, eta, 5)
+    End Sub
+
 End Class
