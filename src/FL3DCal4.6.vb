@@ -848,6 +848,7 @@ Store40:
                 If vx(k) > VarMax(k + 5) Then
                     VarMax(k + 5) = vx(k)
                     KVarMax(k + 5) = i
+                    TimeVMax(k + 5) = TimeNew
                 End If
             Next k
         Next i

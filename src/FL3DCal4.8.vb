@@ -11,7 +11,7 @@ Partial Public Class FL3DCal4
     '============================================================
 
     Private Sub FL3DCal4_Load(ByVal sender As Object, ByVal e _
-            As System.EventArgs) Handles MyBase.Load
+            As System.EventArgs) Handles MyBase.Shown
 
         Dim SD11, Hym As String
 
@@ -31,8 +31,8 @@ Partial Public Class FL3DCal4
         Dim Ie, Ke, I1, Mfin, Kt, Kf As Integer
         Dim TK, TTf, RP1, DtimeY, Stempdy, VelMax As Single
         Dim Dvelmax, Dvelmax0 As Double
-        ' Load runs before the form is visible, so Show is called first to let the status and
-        ' progress appear. The calculation runs on the UI thread and repaints only through
+        ' Shown comes after the form is displayed, so the status and progress appear and Show
+        ' changes nothing. The calculation runs on the UI thread and repaints only through
         ' DoEvents.
         Show()
         '----------------------------------------------------------------

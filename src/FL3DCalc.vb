@@ -91,16 +91,28 @@ Public Class FL3DCalc
         If Mstat = 0 Then
             NKmax = CInt(Val(TextBox5.Text))
             EpsCalc = Val(TextBox6.Text)
+            If (KindFlow > 0 Or KindTherm > 0 Or Kconv > 0) And (NKmax < 1 Or EpsCalc <= 0) Then
+                MsgBox("繰り返し計算回数と収束基準誤差率は正の値としてください！", MsgBoxStyle.OkOnly, "計算条件エラー")
+                Exit Sub
+            End If
         Else
             TimeMax = Val(TextBox7.Text)
             Ntime = CInt(Val(TextBox8.Text))
             DtimeInit = Val(TextBox9.Text)
+            If TimeMax <= 0 Or Ntime < 1 Or DtimeInit <= 0 Then
+                MsgBox("計算打切り時間、出力時間メッシュ数、計算時間間隔は正の値としてください！", MsgBoxStyle.OkOnly, "計算条件エラー")
+                Exit Sub
+            End If
         End If
         If Mstat > 0 Or Kreverse > 0 Then
             DvelMax = Val(TextBox10.Text)
         End If
         If Kreverse > 0 Then
             VelAve = Val(TextBox11.Text)
+            If VelAve <= 0 Or DvelMax <= 0 Then
+                MsgBox("入口平均流速と誤差許容値は正の値としてください！", MsgBoxStyle.OkOnly, "計算条件エラー")
+                Exit Sub
+            End If
         End If
 
         ierr = 0

@@ -141,6 +141,19 @@ Public Class CalcTests
         Assert.Equal(5, times.Count)
         Assert.Equal(0.2, Val(times(4).Split(","c)(2)), 4)
         Assert.Contains(lines, Function(t) t.StartsWith("最終前の計算時間間隔"))
+        ' 剪断速度の最大値の時間は、その値を持つ時間メッシュの時間
+        Dim smax = lines.First(Function(t) t.StartsWith("剪断速度,")).Split(","c).Select(Function(t) Val(t)).ToArray()
+        Dim blk = lines.SkipWhile(Function(t) Not t.StartsWith("＜時間メッシュ番号、時間＞") OrElse Val(t.Split(","c)(2)) <> smax(3)).Skip(1).TakeWhile(Function(t) Not t.StartsWith("＜時間メッシュ番号")).ToArray()
+        Dim shear = Nodes(blk, Array.IndexOf(blk, "＊＊ 剪断速度等の出力 ＊＊"))
+        Assert.Equal(smax(1), shear(CInt(smax(2)) - 1)(1), 5)
+        Assert.Empty(Application.OpenForms.OfType(Of FL3DCal4)())
+    End Sub
+
+    <Fact>
+    Public Sub RunConditionsItsSolverCannotUseStartNoRun()
+        BuildDuct(1, 1, 1, 1, 1, 1)
+        Assert.Null(RunCalc(1, 0, New Dictionary(Of String, String) From {{"TextBox7", "abc"}}))
+        Assert.Equal("計算打切り時間、出力時間メッシュ数、計算時間間隔は正の値としてください！", msgs.Single())
     End Sub
 
     <Fact>
