@@ -2061,8 +2061,8 @@ Public Class FL3DPos4
     End Sub
 
     ''' <summary>
-    ''' Renders steps 0 to Ntime into an off-screen bitmap and saves each one as JPEG under a name
-    ''' from SfileName. The first file has no suffix, and the rest run from _0001 onward.
+    ''' Renders steps KtimeBase to Ntime into an off-screen bitmap and saves each one as JPEG under
+    ''' a name from SfileName. The first file has no suffix, and the rest run from _0001 onward.
     ''' </summary>
     Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click              'ファイル保存開始
         Dim fonta As New Font("ＭＳ ゴシック", 9)
@@ -2094,7 +2094,7 @@ Public Class FL3DPos4
 
         Dim sr As New StreamReader(Fy)
 
-        For kt = 0 To Ntime
+        For kt = KtimeBase To Ntime
 
             Call CfileInp2SU(kt, sr)             '次の時間分のデータ読込み
             gr.Clear(Color.White)

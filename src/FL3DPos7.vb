@@ -308,8 +308,6 @@ Public Class FL3DPos7
             '全体軸上のVecMax
 
             DispScale2(VecMaxb, DispRatio, DispMag)
-            '表示範囲の最大値計算
-            VecMaxCalc(KE1, KE2, VecMax)
             LabBuf = "速度ベクトル図"
             Label1.Text = Title & Cr & LabBuf
 
@@ -370,6 +368,8 @@ Public Class FL3DPos7
                 SurfSort(KE1, KE2)
             End If
         End If
+        '表示範囲の最大値計算
+        VecMaxCalc(KE1, KE2, VecMax)
         LabX = "作画範囲の最大速度＝" & Str(VecMax)
         LabX = LabX & "    時間＝" & Str(TimeAnal)
         gr.DrawString(LabX, drawFont2, drawBrush2, 10, Ylower - 30)

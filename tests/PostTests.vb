@@ -106,6 +106,12 @@ Public Class PostTests
         Return seen
     End Function
 
+    ''' 図の上端（ラベルの行）の画素
+    Private Shared Function LabelStrip(pic As PictureBox) As List(Of Color)
+        Dim bm = CType(pic.Image, Bitmap)
+        Return (From y In Enumerable.Range(0, 30) From x In Enumerable.Range(0, bm.Width) Select bm.GetPixel(x, y)).ToList()
+    End Function
+
     Private Shared Sub CloseAll(forms As List(Of Form))
         For Each f In forms : f.Close() : Next
     End Sub
@@ -222,13 +228,27 @@ Public Class PostTests
             Dim view As Form = If(kind = 6, CType(Application.OpenForms.OfType(Of FL3DPos8)().Single(), Form), Application.OpenForms.OfType(Of FL3DPos7)().Single())
             Assert.Equal(If(kind = 2, 0, 2), FL3DCom.Ktime)
             If kind <> 6 Then Assert.Equal("1", view.Controls.Find("TextBox5", True)(0).Text)   ' 前の表示の後でもベクトルの長さ係数は1
+            If kind <> 6 Then
+                ' 再描画の後も図の上の「作画範囲の最大速度＝」の行は同じ
+                Dim pic = CType(Ctl(view, "PictureBox1"), PictureBox), head = LabelStrip(pic)
+                Btn(view, "Button4").PerformClick()
+                Assert.Equal(head, LabelStrip(pic))
+            End If
             view.Close()
         Next
         RunPost(3, DialogResult.OK, opened)
-        Btn(Assert.Single(opened.OfType(Of FL3DPos1)()), "Button1").PerformClick()
+        Dim f1s = Assert.Single(opened.OfType(Of FL3DPos1)())
+        CType(Ctl(f1s, "RadioButton3"), RadioButton).Checked = True            ' 剪断速度は時間メッシュ1から
+        Btn(f1s, "Button1").PerformClick()
         Dim f4 = Application.OpenForms.OfType(Of FL3DPos2)().Single()
         Btn(f4, "Button1").PerformClick()
-        Application.OpenForms.OfType(Of FL3DPos4)().Single().Close()
+        Dim p4 = Application.OpenForms.OfType(Of FL3DPos4)().Single()
+        Dim jpg = Path.Combine(FL3DCom.DirOpen, "shear")
+        p4.GetType().GetField("Fx", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(p4, jpg & ".jpg")
+        ModalAnswer.Run(DialogResult.OK, Sub() Btn(p4, "Button12").PerformClick())
+        Assert.True(File.Exists(jpg & ".jpg") And File.Exists(jpg & "_0001.jpg"))
+        Assert.False(File.Exists(jpg & "_0002.jpg"))
+        p4.Close()
         f4.Close()
     End Sub
 
