@@ -227,8 +227,8 @@ Public Class PostTests
             Btn(Assert.Single(opened.OfType(Of FL3DPos5)()), "Button1").PerformClick()
             Dim view As Form = If(kind = 6, CType(Application.OpenForms.OfType(Of FL3DPos8)().Single(), Form), Application.OpenForms.OfType(Of FL3DPos7)().Single())
             Assert.Equal(If(kind = 2, 0, 2), FL3DCom.Ktime)
-            If kind <> 6 Then Assert.Equal("1", view.Controls.Find("TextBox5", True)(0).Text)   ' 前の表示の後でもベクトルの長さ係数は1
             If kind <> 6 Then
+                Assert.Equal("1", view.Controls.Find("TextBox5", True)(0).Text)   ' 前の表示の後でもベクトルの長さ係数は1
                 ' 再描画の後も図の上の「作画範囲の最大速度＝」の行は同じ
                 Dim pic = CType(Ctl(view, "PictureBox1"), PictureBox), head = LabelStrip(pic)
                 Btn(view, "Button4").PerformClick()
