@@ -2411,7 +2411,6 @@ Public Class FL3DPos4
         gr.DrawString(sbuf, FontB, brushA, 20.0#, 80.0#)     'ラベル
 
         gr.DrawImage(PictureBox1.Image, 20, 100, 735, 450)
-        gr.Dispose()
 
     End Sub
 

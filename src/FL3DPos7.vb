@@ -1322,7 +1322,6 @@ Public Class FL3DPos7
         Gr1.DrawString(LabX, printFont2, printBrush, 20, 80)
         ' Always printed at 600×450, so a larger picture box is scaled down to fit.
         Gr1.DrawImage(PictureBox1.Image, 20, 100, 600, 450)
-        Gr1.Dispose()
     End Sub
 
     ''' <summary>

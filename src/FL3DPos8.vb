@@ -1537,7 +1537,6 @@ Public Class FL3DPos8
         ' The picture is always printed at 600×450, whatever the on-screen size.
         gr.DrawImage(PictureBox1.Image, 20, 200, 600, 450)
 
-        gr.Dispose()
 
     End Sub
 
