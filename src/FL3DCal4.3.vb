@@ -314,8 +314,8 @@ Partial Public Class FL3DCal4
 			Tf(Neff) = Tf(Neff) / Tk(Neff, mbh)
 			Application.DoEvents()
 			Solver2(mbh, Neff)
-			g.Dispose()
 		End If
+		g.Dispose() : fnt.Dispose() : br.Dispose()
 	End Sub
 
 	Private Sub FlowAnalysisD(ByRef ierror As Integer, ByVal ik As Integer, ByVal mh As Integer)
@@ -478,7 +478,7 @@ Partial Public Class FL3DCal4
 			Solver2SD(mh, nst, ned)
 			Application.DoEvents()
 		Next nblk
-		g.Dispose()
+		g.Dispose() : fnt.Dispose() : br.Dispose()
 	End Sub
 
 	Private Sub FlowAnalysisT(ByRef ierror As Integer, ByVal mbh As Integer)
@@ -542,8 +542,8 @@ Partial Public Class FL3DCal4
 			Tf(Neff) = Tf(Neff) / Tk(Neff, mbh)
 			Application.DoEvents()
 			Solver2(mbh, Neff)
-			g.Dispose()
 		End If
+		g.Dispose() : fnt.Dispose() : br.Dispose()
 	End Sub
 
 	Private Sub FlowAnalysisTD(ByRef ierror As Integer, ByVal mh As Integer)
@@ -694,7 +694,7 @@ Partial Public Class FL3DCal4
 			Solver2SD(mh, nst, ned)
 			Application.DoEvents()
 		Next nblk
-		g.Dispose()
+		g.Dispose() : fnt.Dispose() : br.Dispose()
 	End Sub
 
 	Private Sub FluctCheckT(ByRef aat As Double, ByRef bbt As Double)

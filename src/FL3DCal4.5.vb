@@ -111,8 +111,9 @@ Partial Public Class FL3DCal4
         ' When the file is missing, NparaSet keeps its earlier value and only the check at the end
         ' sets kh.
         If File.Exists(ftemp) Then
+            Dim StrmR As StreamReader = Nothing
             Try
-                Dim StrmR As New StreamReader(ftemp)
+                StrmR = New StreamReader(ftemp)
                 StrmR.ReadLine()
                 csb = StrmR.ReadLine().Split(","c)
                 NparaSet = CInt(csb(1))
@@ -157,6 +158,7 @@ Partial Public Class FL3DCal4
                 StrmR.Close()
             Catch
                 kh = -1
+                If StrmR IsNot Nothing Then StrmR.Close()
             End Try
         End If
         ' Fewer than seven stored sets also sets kh = -1, even after a clean read.
@@ -393,7 +395,9 @@ j1:
         TimConv(btm, bsec)
         NamX = "残り " & btm
         gra.Clear(Color.White)
-        gra.DrawString(NamX, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+        Using fnt As New Font("ＭＳ ゴシック", 9)
+            gra.DrawString(NamX, fnt, Brushes.Black, 1, 1)
+        End Using
         gra.Dispose()
     End Sub
     '*** 残り時間 (Ｂ2 :残りの時間）***
@@ -413,7 +417,9 @@ j1:
 
         NamX = "残り " & btm
         gra.Clear(Color.White)
-        gra.DrawString(NamX, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+        Using fnt As New Font("ＭＳ ゴシック", 9)
+            gra.DrawString(NamX, fnt, Brushes.Black, 1, 1)
+        End Using
         gra.Dispose()
     End Sub
     '*** 結果ファイル１(U) ***

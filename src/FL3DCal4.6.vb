@@ -270,6 +270,7 @@ Partial Public Class FL3DCal4
                 str1 = "ｿﾙﾊﾞｰ1でﾋﾟﾎﾞｯﾄが0になりました！"
                 MsgBox(str1, , "計算エラー")
                 ierror = -1
+                g.Dispose()
                 Exit Sub
             End If
             For k = 2 To j0
@@ -307,7 +308,7 @@ Partial Public Class FL3DCal4
                 k0 = 0
             End If
         Next i
-        g.Dispose()
+        g.Dispose() : f.Dispose() : TBrush.Dispose()
 
     End Sub
 
@@ -353,6 +354,7 @@ Partial Public Class FL3DCal4
                               "ピボット変数が０になりました。"
                 MsgBox(str1, , str0)
                 ierror = -1
+                g.Dispose()
                 Exit Sub
             End If
 
@@ -383,7 +385,7 @@ Partial Public Class FL3DCal4
                 k0 = 0
             End If
         Next kk
-        g.Dispose()
+        g.Dispose() : f.Dispose() : TBrush.Dispose()
 
     End Sub
 
@@ -428,6 +430,7 @@ Partial Public Class FL3DCal4
                 str1 = "ｿﾙﾊﾞｰ1でﾋﾟﾎﾞｯﾄが0になりました！"
                 MsgBox(str1, , "計算エラー")
                 ierror = -1
+                g.Dispose()
                 Exit Sub
             End If
             For j = mh To j0
@@ -461,7 +464,7 @@ Partial Public Class FL3DCal4
             End If
 
         Next i
-        g.Dispose()
+        g.Dispose() : f.Dispose() : TBrush.Dispose()
 
     End Sub
 
@@ -500,7 +503,7 @@ Partial Public Class FL3DCal4
             Tf(kk) = Tf(kk) - ci
         Next kk
 
-        g.Dispose()
+        g.Dispose() : f.Dispose() : TBrush.Dispose()
 
     End Sub
 
@@ -538,7 +541,7 @@ Partial Public Class FL3DCal4
             Tf(i) = Tf(i) - c0
         Next i
 
-        g.Dispose()
+        g.Dispose() : f.Dispose() : TBrush.Dispose()
 
     End Sub
 
@@ -576,7 +579,7 @@ Partial Public Class FL3DCal4
             Tf(i) = Tf(i) - c0
         Next i
 
-        g.Dispose()
+        g.Dispose() : f.Dispose() : TBrush.Dispose()
 
     End Sub
 
@@ -853,7 +856,7 @@ Store40:
             Next k
         Next i
 
-        g.Dispose()
+        g.Dispose() : ff.Dispose() : TBrush.Dispose()
 
     End Sub
 

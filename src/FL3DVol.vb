@@ -210,12 +210,28 @@ Public Class FL3DVol
         '
         If (ierr < 0) Then
             KfileOK = 0
+            Label2.Visible = False
             MsgBox("入力データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
             Exit Sub
         End If
         '
+        '   出力ファイルのオープンチェック
+        '
+        Try
+            ' Opened for appending, so an existing file keeps its contents until ResFile1U
+            ' writes it again.
+            Dim fo As New StreamWriter(Fz, True)
+            fo.Close()
+        Catch
+            Label2.Visible = False
+            MsgBox("出力ファイルが開けません！" & vbCrLf & Fz, MsgBoxStyle.OkOnly, "オープンエラー")
+            Exit Sub
+        End Try
+        '
         '   計算の実行
         '
+        ' The buttons stay disabled: CalcExe yields to the message loop, and the form closes after it.
+        Button1.Enabled = False : Button2.Enabled = False
         Call CalcExe()
         MsgBox("計算が終了しました。" & vbCrLf & "体積" & vbCrLf & Str(VTotal), MsgBoxStyle.OkOnly, "計算確認")
         '

@@ -192,6 +192,20 @@ Public Class CalcTests
     End Sub
 
     <Fact>
+    Public Sub VolumeWithoutOutputFileTellsAndGoesOn()
+        BuildDuct(1, 1, 1, 1, 1, 1)
+        FL3DCom.Fm = Path.Combine(TempDir(), "box.dat")
+        FL3DCom.DfileOutputU(FL3DCom.Fm)
+        Dim fv As New FL3DVol()
+        fv.Show()
+        Ctl(fv, "TextBox2").Text = ""
+        Dim seen = ModalAnswer.Run(DialogResult.OK, Sub() CType(Ctl(fv, "Button1"), Button).PerformClick())
+        Assert.StartsWith("出力ファイルが開けません！", seen.Single())
+        Assert.False(Ctl(fv, "Label2").Visible)
+        fv.Close()
+    End Sub
+
+    <Fact>
     Public Sub ScaledCubeJacobian()
         For n = 1 To 20
             FL3DCom.XE(n) = 1 + Loc(n, 0) : FL3DCom.YE(n) = 1.5 * (1 + Loc(n, 1)) : FL3DCom.ZE(n) = 2 * (1 + Loc(n, 2))
