@@ -577,7 +577,7 @@ Public Class FL3DDat2
         If ntimeb = 0 Then
             Do
                 strx = rs.ReadLine
-            Loop Until strx = "＊＊ 速度・圧力等の出力 ＊＊"
+            Loop Until strx = "＊＊ 速度・圧力等の出力 ＊＊" Or strx Is Nothing
         Else                                            '2006,09,08
             j = 0
             Do
@@ -588,7 +588,15 @@ Public Class FL3DDat2
                     End If
                     j = j + 1
                 End If
-            Loop
+            Loop Until strx Is Nothing
+        End If
+        ' The end of the file without the block (too few blocks, or a negative number) reads
+        ' nothing; KfileOK 0 tells the caller.
+        If strx Is Nothing Then
+            rs.Close()
+            KfileOK = 0
+            MsgBox("指定の時間メッシュのデータが解析結果ファイルにありません！", MsgBoxStyle.OkOnly, "結果ファイルエラー")
+            Exit Sub
         End If
         ' Skips the one line after the marker before the node lines begin.
         strx = rs.ReadLine
@@ -651,7 +659,7 @@ Public Class FL3DDat2
                 kthermb = 1
                 Exit Do
             End If
-        Loop
+        Loop Until strx Is Nothing
         rs.Close()
 
     End Sub
@@ -896,6 +904,10 @@ Public Class FL3DDat2
                 NColTotal = Npoint - 1
                 Nline = 3
             Case 2
+                ' The store drops rows marked -1, so the grid is rebuilt and the row count is
+                ' taken after it; the snapshot below then holds the rows as stored.
+                BDatStore()
+                BDatDisp()
                 NColTotal = NboundP - 1
                 If IncVisc = 0 Then
                     Nline = 2
@@ -904,8 +916,9 @@ Public Class FL3DDat2
                     ' component. Ndim 4 gives columns 2 to 9 and Nline 9.
                     Nline = 2 * Ndim + 1
                 End If
-                BDatStore()
             Case 3
+                BSDatStore()
+                BSDatDisp()
                 NColTotal = NboundS - 1
                 If IncVisc = 0 Then
                     Nline = 3
@@ -914,23 +927,25 @@ Public Class FL3DDat2
                     ' 4 gives Nline 10.
                     Nline = 2 * Ndim + 2
                 End If
-                BSDatStore()
             Case 4
+                TDatStore()
+                TDatDisp()
                 NColTotal = NBtempP - 1
                 Nline = 2
-                TDatStore()
             Case 5
+                TSDatStore()
+                TSDatDisp()
                 NColTotal = NBtempS - 1
                 Nline = 3
-                TSDatStore()
             Case 6
+                FluxDatStore()
+                FluxDatDisp()
                 NColTotal = Nflux - 1
                 Nline = 3
-                FluxDatStore()
             Case 8
                 NColTotal = Npoint - 1
-                ' Nline is fixed at 4, the last column of VinitDisp's table, whatever Ndim is.
-                Nline = 4
+                ' VinitDisp fills columns 1 to Ndim of its table.
+                Nline = Ndim
                 VinitStore()
             Case 9
                 NColTotal = Npoint - 1
@@ -1008,11 +1023,13 @@ Public Class FL3DDat2
                         kc = ic + k
 
                         If kc <= Nline And kc > 0 Then
-                            ' With IncVisc nonzero, even column 2k is the flag of component k and
-                            ' odd column 2k+1 its value. Column 4 writes JfixP(jl, 2) and column 5
-                            ' writes VfixP(jl, 2).
+                            ' With IncVisc 0, column 2 is the φ value. Otherwise even column 2k is
+                            ' the flag of component k and odd column 2k+1 its value. Column 4 writes
+                            ' JfixP(jl, 2) and column 5 writes VfixP(jl, 2).
                             If kc = 1 Then
                                 NrestP(jl) = Val(s(k))     '1)節点拘束点番号
+                            ElseIf IncVisc = 0 Then
+                                VfixP(jl, 1) = Val(s(k))   'φ値
                             Else
                                 kk = kc
                                 kc = Int(kk / 2)
@@ -1047,6 +1064,11 @@ Public Class FL3DDat2
                                 ' gives JfixS(jl, 1), column 4 VfixS(jl, 1), and column 10
                                 ' VfixS(jl, 4).
                                 Case Else
+                                    ' With IncVisc 0, column 3 is the φ value.
+                                    If IncVisc = 0 Then
+                                        VfixS(jl, 1) = Val(s(k))
+                                        Exit Select
+                                    End If
 
                                     '-->2004.02.19
                                     kk = kc - 1
@@ -2128,6 +2150,7 @@ out:    KdataChange = 1
                     j = 1
             End Select
             CfileInputU(strt, j, kthermb, ntimeb, knum)      '2006,09,08
+            If KfileOK = 0 Then Exit Sub
 
             ' Kchange makes Button1 store the loaded values. The Disp call then puts fixed values
             ' back on fixed nodes.

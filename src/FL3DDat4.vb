@@ -5,7 +5,7 @@ Public Class FL3DDat4
     Dim NNelem2(,), NrestP2(), KsurfRest2(,) As Integer
     Dim VfixP2(,), VfixS2(,) As Single
 
-    Private Sub CfileInput2U(ByVal fxx As String)
+    Private Function CfileInput2U(ByVal fxx As String) As Boolean
         Dim ff As System.IO.StreamReader
         Dim aa As String, KK, II, JJ, NN As Integer
         Dim CC() As String
@@ -23,7 +23,12 @@ Public Class FL3DDat4
         '＊＊ 速度・圧力等の出力 ＊＊ まで飛ばす
         Do
             aa = ff.ReadLine
-        Loop Until aa = "＊＊ 速度・圧力等の出力 ＊＊"
+        Loop Until aa = "＊＊ 速度・圧力等の出力 ＊＊" Or aa Is Nothing
+        If aa Is Nothing Then
+            ff.Close()
+            MsgBox("解析結果ファイルに速度・圧力等の出力がありません！", , "データエラー")
+            Exit Function
+        End If
         aa = ff.ReadLine
 
         ' Line II is taken as node II, so the result file must list the same nodes as the data
@@ -39,8 +44,9 @@ Public Class FL3DDat4
             End If
         Next
         ff.Close()
-    End Sub
-    Private Sub DfileInput2U(ByVal fxx As String)
+        Return True
+    End Function
+    Private Function DfileInput2U(ByVal fxx As String) As Boolean
         Dim ff As System.IO.StreamReader
         Dim aa As String
         Dim KK, II, JJ, NMM As Integer
@@ -53,12 +59,12 @@ Public Class FL3DDat4
         If CC(0) <> "プログラム名" Then
             MsgBox("本ソフトのUTF-8データファイルとは違います！", , "データエラー")
             ff.Close()
-            Exit Sub
+            Exit Function
         End If
         If CC(1) <> "Flow3DLiq" Then
             MsgBox("データファイルが違います！", , "データエラー")
             ff.Close()
-            Exit Sub
+            Exit Function
         End If
 
         CC = ff.ReadLine.Split(",") 'バージョン名
@@ -66,7 +72,9 @@ Public Class FL3DDat4
         ff.ReadLine() '要素名
         If KK <> KindElem Then
             MsgBox("要素種類が異なります！", , "データエラー")
+            ff.Close()
             Me.Close()
+            Exit Function
         End If
 
         If KindElem = 0 Then
@@ -76,7 +84,9 @@ Public Class FL3DDat4
         CC = ff.ReadLine.Split(",") '解析モード名
         If CInt(CC(1)) = 0 Then
             MsgBox("粘性なしの結果ファイルは使用できません！", , "データエラー")
+            ff.Close()
             Me.Close()
+            Exit Function
         End If
         CC = ff.ReadLine.Split(",")
         Npoint2 = CC(1) '節点数
@@ -149,8 +159,8 @@ Public Class FL3DDat4
             Next
         End If
         ff.Close()
-        Exit Sub
-    End Sub
+        Return True
+    End Function
 
     Private Sub EntrancePrep()
         '入力データの節点の速度・圧力固定処理（入口）
@@ -373,6 +383,7 @@ Public Class FL3DDat4
                 ff.Close()
             Catch
                 '例外が発生した時の処理
+                If ff IsNot Nothing Then ff.Close()
                 If KK = 1 Then
                     aa = "入力"
                 Else
@@ -391,7 +402,7 @@ Public Class FL3DDat4
             End If
         Next
 
-        DfileInput2U(Fm2)
+        If Not DfileInput2U(Fm2) Then Exit Sub
         Label5.Visible = True
 
         ' Order is fixed: EntrancePrep needs the counts and fixes read by DfileInput2U, and
@@ -399,7 +410,10 @@ Public Class FL3DDat4
         ' data file's own fix values must be used up first.
         EntrancePrep()
         FL3DCom.CfileIn1U(Fy2)
-        CfileInput2U(Fy2)
+        If Not CfileInput2U(Fy2) Then
+            Label5.Visible = False
+            Exit Sub
+        End If
         EntranceTreat()
         KdataChange = 1
         Label5.Visible = False

@@ -696,7 +696,7 @@ Public Class FL3DDraw2
             '
             n = NboundS
             For k = 1 To Nelem
-                For j = 1 To 6
+                For j = 1 To NsidePmd
                     If KAppSide(k, j) > 0 Then
                         n = n + 1
                         KsurfRest(n, 1) = k : KsurfRest(n, 2) = j
@@ -1723,9 +1723,10 @@ Public Class FL3DDraw2
                 End Select
             End If
         End If
-        ' Button4 is offered only when editing the picked face with KmouseDset = 3. Its handler
-        ' also acts only for KmouseDset = 3.
-        If KDrawDatMod = 0 And KmouseDset = 3 Then
+        ' Button4 is offered only when editing the picked face with KmouseDset = 3, nodal
+        ' temperatures, which needs viscosity (with IncVisc 0, 3 is the flux). Its handler also
+        ' acts only for KmouseDset = 3.
+        If KDrawDatMod = 0 And KmouseDset = 3 And IncVisc <> 0 Then
             Button4.Visible = True
             Button4.Enabled = True
         Else

@@ -265,6 +265,11 @@ Public Class FL3DMenu
         Call UFileAOpen(6)
     End Sub
     Private Sub UFileAOpen(ByVal i As Integer)
+        Dim Kstore As Integer
+
+        Call DataStoreCheck(Kstore)
+        If Kstore = 7 Then Exit Sub
+
         ' i runs from 1 to 6, matching UseFileA1 to UseFileA6. Fm must be set before AnalDat6 is
         ' created so the form reads the chosen file.
         Fm = UFileA(i)
@@ -399,7 +404,11 @@ Public Class FL3DMenu
 
     '***** メニュー／計算／入口速度対応逆解析 *****
     Private Sub MenuCal2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCal2.Click
-        ' This entry skips DataStoreCheck, unlike the steady and unsteady entries.
+        Dim Kstore As Integer
+
+        Call DataStoreCheck(Kstore)
+        If Kstore = 7 Then Exit Sub
+
         Kreverse = 1
         Mstat = 0
         Dim targetform As FL3DCalc = New FL3DCalc()

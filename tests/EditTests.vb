@@ -136,6 +136,80 @@ Public Class EditTests
         CloseAll()
     End Sub
 
+    ' Stage 2 (fixed nodes) with three rows: row 2 marked -1, then three values pasted from row 1.
+    ' The store drops row 2 first, so the paste fills the two kept rows and drops the third.
+    <Fact>
+    Public Sub PasteAfterARowMarkedForDeletionFillsTheKeptRows()
+        Mesh(1)
+        FL3DCom.Koption(2) = 0 : FL3DCom.Koption(3) = 0
+        FL3DCom.NboundP = 3 : FL3DCom.NrestP = {0, 1, 2, 3}
+        FL3DCom.JfixP = New Integer(3, 4) {} : FL3DCom.VfixP = New Single(3, 4) {}
+        Dim f2 As New FL3DDat2
+        f2.Show()
+        Dim dt = CType(GetType(FL3DDat2).GetField("Dtx", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f2), DataTable)
+        dt.Rows(1)(1) = "-1"
+        Dim g = CType(C(f2, "DataGrid1"), DataGridView)
+        g.CurrentCell = g(1, 0)
+        Clipboard.SetText("5" & vbCrLf & "6" & vbCrLf & "7")
+        Click(f2, "Button6")
+        Assert.Equal({2, 5, 6}, {FL3DCom.NboundP, FL3DCom.NrestP(1), FL3DCom.NrestP(2)})
+        Click(f2, "Button7")                                   ' undo gives back the stored rows
+        Assert.Equal({2, 1, 3}, {FL3DCom.NboundP, FL3DCom.NrestP(1), FL3DCom.NrestP(2)})
+        CloseAll()
+    End Sub
+
+    ' Without viscosity the fixed node and fixed face rows hold one φ value, and a paste there
+    ' sets the value.
+    <Fact>
+    Public Sub PastedPotentialValuesAreStoredAsValues()
+        Mesh(1)
+        FL3DCom.IncVisc = 0 : FL3DCom.Koption(2) = 0 : FL3DCom.Koption(3) = 0
+        FL3DCom.NboundP = 1 : FL3DCom.NrestP = {0, 1}
+        FL3DCom.JfixP = New Integer(1, 4) {} : FL3DCom.VfixP = New Single(1, 4) {}
+        FL3DCom.NboundS = 1 : FL3DCom.KsurfRest = New Integer(,) {{0, 0, 0}, {0, 1, 6}}
+        FL3DCom.JfixS = New Integer(1, 4) {} : FL3DCom.VfixS = New Single(1, 4) {}
+        Dim f2 As New FL3DDat2
+        f2.Show()
+        Dim g = CType(C(f2, "DataGrid1"), DataGridView)
+        g.CurrentCell = g(2, 0)
+        Clipboard.SetText("2.5")
+        Click(f2, "Button6")
+        Assert.Equal(2.5F, FL3DCom.VfixP(1, 1))
+        GridNext(f2, {})
+        g.CurrentCell = g(3, 0)
+        Clipboard.SetText("1.5")
+        Click(f2, "Button6")
+        Assert.Equal(1.5F, FL3DCom.VfixS(1, 1))
+        Assert.Equal({0, 0}, {FL3DCom.JfixP(1, 1), FL3DCom.JfixS(1, 1)})
+        CloseAll()
+    End Sub
+
+    ' A result file of two time meshes that holds only the first block: time 2 and a negative
+    ' time end at the end of the file with a message.
+    <Fact>
+    Public Sub InitialVelocitiesFromAMissingTimeEndWithAMessage()
+        Mesh(1)
+        Dim fy = Path.Combine(TempDir(), "r.rep")
+        Dim lines As New List(Of String) From {"a", "b", "c", "解析種類（0:定常、1:非定常）, 1", "x,1,x,2", "等温流", "＊＊ 速度・圧力等の出力 ＊＊", "head"}
+        For i = 1 To 20
+            lines.Add(i & ",1,2,3,4")
+        Next
+        File.WriteAllLines(fy, lines)
+        ReDim FL3DCom.Vinit(20, 4)
+        Dim f2 As New FL3DDat2
+        f2.Show()
+        Dim read = GetType(FL3DDat2).GetMethod("CfileInputU", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each t In {2, -1}
+            FL3DCom.KfileOK = 1
+            Dim seen = ModalAnswer.Run(DialogResult.OK, Sub() read.Invoke(f2, New Object() {fy, 0, 0, 2, t}))
+            Assert.Equal({"指定の時間メッシュのデータが解析結果ファイルにありません！"}, seen)
+            Assert.Equal(0, FL3DCom.KfileOK)
+        Next
+        read.Invoke(f2, New Object() {fy, 0, 0, 2, 0})
+        Assert.Equal(4.0F, FL3DCom.Vinit(20, 4))
+        CloseAll()
+    End Sub
+
     <Fact>
     Public Sub MoveTurnsAboutTheOriginThenShifts()
         Mesh(1)

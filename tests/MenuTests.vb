@@ -77,4 +77,16 @@ Public Class MenuTests
         Assert.Empty(seen)
         Assert.Equal(0, Kstore)
     End Sub
+    <Fact>
+    Public Sub RecentFileAsksBeforeUnsavedDataIsDropped()
+        Dim menu = StartMenu()
+        FL3DCom.KdataChange = 1 : FL3DCom.Fm = "a.dat" : FL3DCom.UFileA(1) = "b.dat"
+        Dim open = GetType(FL3DMenu).GetMethod("UFileAOpen", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim seen = ModalAnswer.Run(DialogResult.No, Sub() open.Invoke(menu, New Object() {1}))
+        Assert.Contains("保存しないで続けますか？", seen.Single())
+        Assert.Equal("a.dat", FL3DCom.Fm)
+        Assert.Empty(Application.OpenForms.OfType(Of AnalDat6)())
+        FL3DCom.KdataChange = 0
+        menu.Close()
+    End Sub
 End Class

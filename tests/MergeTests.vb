@@ -52,4 +52,43 @@ Public Class MergeTests
         Assert.Equal(1, FL3DCom.NboundS)
         Assert.Equal(1, FL3DCom.KsurfRest(1, 2))
     End Sub
+    ' A data file of another format, another element kind or no viscosity stops the job at its
+    ' message: no save is offered and the current fixes stay.
+    <Fact>
+    Public Sub InletValuesStopAtARejectedDataFile()
+        CalcTests.BuildDuct(1, 1, 2, 1, 1, 2, 10)
+        CalcTests.RunCalc(0, 0, New Dictionary(Of String, String))
+        Dim lines = File.ReadAllLines(FL3DCom.Fm), fbad = FL3DCom.Fm & ".bad.dat"
+        For Each c In {"0|foo,bar|本ソフトのUTF-8データファイルとは違います！", "1|要素種類（0:20節点六面体）,1|要素種類が異なります！",
+                       "3|粘性の有無（0:なし、1:有り）,0|粘性なしの結果ファイルは使用できません！"}
+            Dim p = c.Split("|"c), bad = CType(lines.Clone(), String())
+            bad(CInt(p(0))) = p(1)
+            File.WriteAllLines(fbad, bad)
+            FL3DCom.KdataChange = 0
+            Dim f As New FL3DDat4()
+            f.Show()
+            f.TextBox1.Text = fbad
+            Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
+            Assert.Equal({p(2)}, seen)
+            Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
+            If Not f.IsDisposed Then f.Close()
+        Next
+    End Sub
+
+    ' A result file without the velocity and pressure block ends the job with a message.
+    <Fact>
+    Public Sub InletValuesStopAtAResultWithoutTheBlock()
+        CalcTests.BuildDuct(1, 1, 2, 1, 1, 2, 10)
+        Dim lines = CalcTests.RunCalc(0, 0, New Dictionary(Of String, String))
+        Dim fy = FL3DCom.Fm & ".head.rep"
+        File.WriteAllLines(fy, lines.TakeWhile(Function(l) l <> "＊＊ 速度・圧力等の出力 ＊＊"))
+        FL3DCom.KdataChange = 0
+        Dim f As New FL3DDat4()
+        f.Show()
+        f.TextBox2.Text = fy
+        Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
+        Assert.Equal({"解析結果ファイルに速度・圧力等の出力がありません！"}, seen)
+        Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
+        f.Close()
+    End Sub
 End Class
