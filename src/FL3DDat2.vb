@@ -953,6 +953,10 @@ Public Class FL3DDat2
                 TinitStore()
         End Select
 
+        ' Rows dropped by the store can leave the anchor below the last row. The current cell then
+        ' goes back to the last row, not to the grid's new-row line.
+        If Inum > NColTotal And NColTotal >= 0 Then Inum = NColTotal
+
         ' DataBuf is indexed (grid column, zero-based row). It holds the grid text as it stands
         ' before this paste, typed but unstored edits included, and CancelTreat reads it back.
         ' Column 0, the sequence number, is not kept.
