@@ -222,6 +222,12 @@ Public Class FL3DMenu
 
     '***** 解析データ／構造の合成 *****
     Private Sub MenuFile7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFile7.Click
+        Dim Kstore As Integer
+
+        ' The merge reads the base and added files into the model, so it is a load as well.
+        Call DataStoreCheck(Kstore)
+        If Kstore = 7 Then Exit Sub
+
         Dim targetform As FL3DDat9 = New FL3DDat9()
         targetform.Show()
     End Sub

@@ -78,7 +78,7 @@ Public Class MenuTests
         Assert.Equal(0, Kstore)
     End Sub
     <Fact>
-    Public Sub RecentFileAsksBeforeUnsavedDataIsDropped()
+    Public Sub RecentFileAndMergeAskBeforeUnsavedDataIsDropped()
         Dim menu = StartMenu()
         FL3DCom.KdataChange = 1 : FL3DCom.Fm = "a.dat" : FL3DCom.UFileA(1) = "b.dat"
         Dim open = GetType(FL3DMenu).GetMethod("UFileAOpen", BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -86,6 +86,9 @@ Public Class MenuTests
         Assert.Contains("保存しないで続けますか？", seen.Single())
         Assert.Equal("a.dat", FL3DCom.Fm)
         Assert.Empty(Application.OpenForms.OfType(Of AnalDat6)())
+        seen = ModalAnswer.Run(DialogResult.No, Sub() menu.MenuFile7.PerformClick())  ' 構造の合成
+        Assert.Contains("保存しないで続けますか？", seen.Single())
+        Assert.Empty(Application.OpenForms.OfType(Of FL3DDat9)())
         FL3DCom.KdataChange = 0
         menu.Close()
     End Sub
