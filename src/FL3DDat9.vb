@@ -509,41 +509,40 @@ Public Class FL3DDat9
         Dim np As Integer
         '
         Dim gr1 As Graphics = PictureBox1.CreateGraphics()
-        Try
-            '
-            '  ベース構造データファイルが存在していれば描画する
-            '
-            If IO.File.Exists(FL3DCom.Fm) = True Then
-                kh = 0
-                Try
-                    FL3DCom.DfileInputU(FL3DCom.Fm)
-                Catch ex As Exception
-                    kh = -1
-                End Try
-                If kh < 0 Then
-                    MsgBox("ベース構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+        '
+        '  ベース構造データファイルが存在していれば描画する
+        '
+        If IO.File.Exists(FL3DCom.Fm) = True Then
+            kh = 0
+            Try
+                FL3DCom.DfileInputU(FL3DCom.Fm)
+            Catch ex As Exception
+                kh = -1
+            End Try
+            If kh < 0 Then
+                MsgBox("ベース構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                gr1.Dispose()
+                Exit Sub
+            End If
+            ' In adjusted mode np stays 0 and no join-point marker is drawn. Otherwise the node
+            ' must exist in this mesh.
+            If KindAssem3 > 0 Then
+                np = KP3base
+                If np < 1 Or np > FL3DCom.Npoint Then
+                    MsgBox("結合点の節点番号にエラーがあります！", MsgBoxStyle.OkOnly, "結合点設定エラー")
+                    gr1.Dispose()
                     Exit Sub
                 End If
-                ' In adjusted mode np stays 0 and no join-point marker is drawn. Otherwise the node
-                ' must exist in this mesh.
-                If KindAssem3 > 0 Then
-                    np = KP3base
-                    If np < 1 Or np > FL3DCom.Npoint Then
-                        MsgBox("結合点の節点番号にエラーがあります！", MsgBoxStyle.OkOnly, "結合点設定エラー")
-                        Exit Sub
-                    End If
-                End If
-                Application.DoEvents()
-                gr1.Clear(Color.White)
-                ' DrawExecute uses CenterPos and Rlenmaxb from Button5_Click, so the preview is
-                ' scaled correctly only after that has run.
-                DrawExecute(np, gr1)
-            Else
-                MsgBox("ベースファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
             End If
-        Finally
-            gr1.Dispose()
-        End Try
+            Application.DoEvents()
+            gr1.Clear(Color.White)
+            ' DrawExecute uses CenterPos and Rlenmaxb from Button5_Click, so the preview is scaled
+            ' correctly only after that has run.
+            DrawExecute(np, gr1)
+        Else
+            MsgBox("ベースファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
+        End If
+        gr1.Dispose()
     End Sub
 
     Private Sub Picture2Draw()
@@ -551,37 +550,36 @@ Public Class FL3DDat9
         Dim np As Integer
         '
         Dim gr1 As Graphics = PictureBox2.CreateGraphics()
-        Try
-            '
-            '  追加構造データファイルが存在していれば描画する
-            '
-            If IO.File.Exists(FL3DCom.Fadd) = True Then
-                kh = 0
-                Try
-                    FL3DCom.DfileInputU(FL3DCom.Fadd)
-                Catch ex As Exception
-                    kh = -1
-                End Try
-                If kh < 0 Then
-                    MsgBox("追加構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+        '
+        '  追加構造データファイルが存在していれば描画する
+        '
+        If IO.File.Exists(FL3DCom.Fadd) = True Then
+            kh = 0
+            Try
+                FL3DCom.DfileInputU(FL3DCom.Fadd)
+            Catch ex As Exception
+                kh = -1
+            End Try
+            If kh < 0 Then
+                MsgBox("追加構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                gr1.Dispose()
+                Exit Sub
+            End If
+            If KindAssem3 > 0 Then
+                np = KP3add
+                If np < 1 Or np > FL3DCom.Npoint Then
+                    MsgBox("結合点の節点番号にエラーがあります！", MsgBoxStyle.OkOnly, "結合点設定エラー")
+                    gr1.Dispose()
                     Exit Sub
                 End If
-                If KindAssem3 > 0 Then
-                    np = KP3add
-                    If np < 1 Or np > FL3DCom.Npoint Then
-                        MsgBox("結合点の節点番号にエラーがあります！", MsgBoxStyle.OkOnly, "結合点設定エラー")
-                        Exit Sub
-                    End If
-                End If
-                Application.DoEvents()
-                gr1.Clear(Color.White)
-                DrawExecute(np, gr1)
-            Else
-                MsgBox("追加ファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
             End If
-        Finally
-            gr1.Dispose()
-        End Try
+            Application.DoEvents()
+            gr1.Clear(Color.White)
+            DrawExecute(np, gr1)
+        Else
+            MsgBox("追加ファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
+        End If
+        gr1.Dispose()
     End Sub
 
 
