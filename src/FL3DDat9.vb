@@ -477,6 +477,8 @@ Public Class FL3DDat9
         End If
 
         gr.DrawString(FL3DCom.Title, fn1, b2, 4, 4)
+        fn1.Dispose()
+        b2.Dispose()
         '
         '   陰線消去しながら面を描く
         '
@@ -519,6 +521,7 @@ Public Class FL3DDat9
             End Try
             If kh < 0 Then
                 MsgBox("ベース構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                gr1.Dispose()
                 Exit Sub
             End If
             ' In adjusted mode np stays 0 and no join-point marker is drawn. Otherwise the node
@@ -527,6 +530,7 @@ Public Class FL3DDat9
                 np = KP3base
                 If np < 1 Or np > FL3DCom.Npoint Then
                     MsgBox("結合点の節点番号にエラーがあります！", MsgBoxStyle.OkOnly, "結合点設定エラー")
+                    gr1.Dispose()
                     Exit Sub
                 End If
             End If
@@ -535,10 +539,10 @@ Public Class FL3DDat9
             ' DrawExecute uses CenterPos and Rlenmaxb from Button5_Click, so the preview is scaled
             ' correctly only after that has run.
             DrawExecute(np, gr1)
-            gr1.Dispose()
         Else
             MsgBox("ベースファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
         End If
+        gr1.Dispose()
     End Sub
 
     Private Sub Picture2Draw()
@@ -558,22 +562,24 @@ Public Class FL3DDat9
             End Try
             If kh < 0 Then
                 MsgBox("追加構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                gr1.Dispose()
                 Exit Sub
             End If
             If KindAssem3 > 0 Then
                 np = KP3add
                 If np < 1 Or np > FL3DCom.Npoint Then
                     MsgBox("結合点の節点番号にエラーがあります！", MsgBoxStyle.OkOnly, "結合点設定エラー")
+                    gr1.Dispose()
                     Exit Sub
                 End If
             End If
             Application.DoEvents()
             gr1.Clear(Color.White)
             DrawExecute(np, gr1)
-            gr1.Dispose()
         Else
             MsgBox("追加ファイルが開けません！", MsgBoxStyle.OkOnly, "オープンエラー")
         End If
+        gr1.Dispose()
     End Sub
 
 

@@ -222,6 +222,12 @@ Public Class FL3DMenu
 
     '***** 解析データ／構造の合成 *****
     Private Sub MenuFile7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFile7.Click
+        Dim Kstore As Integer
+
+        ' The merge reads the base and added files into the model, so it is a load as well.
+        Call DataStoreCheck(Kstore)
+        If Kstore = 7 Then Exit Sub
+
         Dim targetform As FL3DDat9 = New FL3DDat9()
         targetform.Show()
     End Sub
@@ -265,6 +271,11 @@ Public Class FL3DMenu
         Call UFileAOpen(6)
     End Sub
     Private Sub UFileAOpen(ByVal i As Integer)
+        Dim Kstore As Integer
+
+        Call DataStoreCheck(Kstore)
+        If Kstore = 7 Then Exit Sub
+
         ' i runs from 1 to 6, matching UseFileA1 to UseFileA6. Fm must be set before AnalDat6 is
         ' created so the form reads the chosen file.
         Fm = UFileA(i)
@@ -399,7 +410,11 @@ Public Class FL3DMenu
 
     '***** メニュー／計算／入口速度対応逆解析 *****
     Private Sub MenuCal2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCal2.Click
-        ' This entry skips DataStoreCheck, unlike the steady and unsteady entries.
+        Dim Kstore As Integer
+
+        Call DataStoreCheck(Kstore)
+        If Kstore = 7 Then Exit Sub
+
         Kreverse = 1
         Mstat = 0
         Dim targetform As FL3DCalc = New FL3DCalc()
