@@ -35,6 +35,11 @@ Public Class FL3DDat4
         ' file in the same order. Column 0 is skipped.
         For II = 1 To Npoint2 '節点データの読込み
             aa = ff.ReadLine
+            If aa Is Nothing Then
+                ff.Close()
+                MsgBox("解析結果ファイルの節点数が足りません！", , "データエラー")
+                Exit Function
+            End If
             CC = aa.Split(",")
             If Kapp(II) > 0 Then
                 KK = Kapp(II)

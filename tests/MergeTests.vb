@@ -75,20 +75,25 @@ Public Class MergeTests
         Next
     End Sub
 
-    ' A result file without the velocity and pressure block ends the job with a message.
+    ' A result file without the velocity and pressure block, or with fewer node lines than the
+    ' data file has nodes, ends the job with a message.
     <Fact>
     Public Sub InletValuesStopAtAResultWithoutTheBlock()
         CalcTests.BuildDuct(1, 1, 2, 1, 1, 2, 10)
         Dim lines = CalcTests.RunCalc(0, 0, New Dictionary(Of String, String))
         Dim fy = FL3DCom.Fm & ".head.rep"
-        File.WriteAllLines(fy, lines.TakeWhile(Function(l) l <> "＊＊ 速度・圧力等の出力 ＊＊"))
-        FL3DCom.KdataChange = 0
-        Dim f As New FL3DDat4()
-        f.Show()
-        f.TextBox2.Text = fy
-        Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
-        Assert.Equal({"解析結果ファイルに速度・圧力等の出力がありません！"}, seen)
-        Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
-        f.Close()
+        Dim at = Array.IndexOf(lines, "＊＊ 速度・圧力等の出力 ＊＊")
+        For Each c In {"0|解析結果ファイルに速度・圧力等の出力がありません！", "3|解析結果ファイルの節点数が足りません！"}
+            Dim p = c.Split("|"c)
+            File.WriteAllLines(fy, lines.Take(at + CInt(p(0))))
+            FL3DCom.KdataChange = 0
+            Dim f As New FL3DDat4()
+            f.Show()
+            f.TextBox2.Text = fy
+            Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
+            Assert.Equal({p(1)}, seen)
+            Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
+            f.Close()
+        Next
     End Sub
 End Class
