@@ -43,6 +43,7 @@ Public Class FL3DPos4
     Dim Nstore As Integer
     Dim TimeAnal As Single, TimeWait As Single
     Dim Xmb As Single, Ymb As Single
+    Dim Xmd As Single, Ymd As Single                       'ボタンを押した点（拡大矩形の起点）
     Dim XYfocus As Rectangle
     '--- 3角形要素作画関連の配列定義 ---
     Dim Knum(3) As Integer
@@ -896,6 +897,7 @@ Public Class FL3DPos4
                 End If
             End If
 
+            pen1.Dispose()
         Next ka
 
 
@@ -1970,6 +1972,7 @@ Public Class FL3DPos4
                     If TimeLap(d1, d2) > TimeWait Then Exit Do
                 Loop
             End If
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -2075,6 +2078,8 @@ Public Class FL3DPos4
 
         If Fx = "" Then
             MsgBox("保存ファイルが設定されていませｎ！", , "保存ファイルエラー")
+            gr.Dispose()
+            bimage.Dispose()
             Exit Sub
         End If
 
@@ -2118,6 +2123,7 @@ Public Class FL3DPos4
         Button1.Visible = True
         MsgBox("スライドのファイル保存が終了しました！", , "動作終了")
         gr.Dispose()
+        bimage.Dispose()
     End Sub
 
     ''' <summary>
@@ -2171,6 +2177,10 @@ Public Class FL3DPos4
                         Ymb = e.Y
                         Xmouse(1) = Xmb
                         Ymouse(1) = Ymb
+                        Xmd = Xmb
+                        Ymd = Ymb
+                        Xmouse(2) = Xmb
+                        Ymouse(2) = Ymb
 
                         KmouseDrag = 1
                     End If
@@ -2206,11 +2216,13 @@ Public Class FL3DPos4
                             End If
                             Xmb = e.X
                             Ymb = e.Y
+                            Xmouse(1) = Xmd
+                            Ymouse(1) = Ymd
                             Xmouse(2) = Xmb
                             Ymouse(2) = Ymb
                             Dim hh As Integer
                             ' The corners are kept sorted so that Xmouse(1) and Ymouse(1) are the
-                            ' top left.
+                            ' top left; both are set again from the press point at every move.
                             If Xmouse(1) > Xmouse(2) Then
                                 hh = Xmouse(1)
                                 Xmouse(1) = Xmouse(2)
@@ -2321,7 +2333,7 @@ Public Class FL3DPos4
                 q = Xmouse(2)
                 s = Ymouse(2)
 
-                If e.Button = Windows.Forms.MouseButtons.Left Then  '左クリックのとき
+                If e.Button = Windows.Forms.MouseButtons.Left And KmouseDrag > 1 Then  '左ドラッグのとき
                     kf2 = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
                     If kf2 = MsgBoxResult.Yes Then
                         Xmouse(1) = p
@@ -2358,7 +2370,6 @@ Public Class FL3DPos4
                             Next i
                         Else
                             mval = 1
-                            Nstore = Nstore + 1
                             KmouseDrag = 1            '点滅フォーカス線の停止設定
                             InitFlag = 0
                             KparamChange = 1

@@ -27,6 +27,7 @@ Public Class FL3DPos7
 
     Dim Xmb As Single                       'ドラッグ中のマウス座標（X成分）
     Dim Ymb As Single                       'ドラッグ中のマウス座標（Y成分）
+    Dim Xmd, Ymd As Single                  'ボタンを押した点（拡大矩形の起点）
     Dim XYfocus As Rectangle                'ドラッグ中の四辺の座標
     Dim KcomStore(8) As Integer             '共通辺処理の選択を保存する配列（0:なし、1:あり）
     Dim KdrawStore(,) As Integer            '要素の選択を保存する２次配列（0:なし、1:あり）
@@ -958,6 +959,7 @@ Public Class FL3DPos7
                 Loop Until TimeLap(AnalDate1, AnalDate2) > TimeWait
             End If
             '画像の作成
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             GR6 = Graphics.FromImage(PictureBox1.Image)
@@ -1044,6 +1046,8 @@ Public Class FL3DPos7
         Dim Gr01 As Graphics = Graphics.FromImage(Pic)
         If Fx = "" Then
             MsgBox("保存ファイルが設定されていませｎ！", MsgBoxStyle.OkOnly, "保存ファイルエラー")
+            Gr01.Dispose()
+            Pic.Dispose()
             Exit Sub
         End If
         FileName(Fx, Fao)
@@ -1080,6 +1084,7 @@ Public Class FL3DPos7
         Button1.Visible = True
         MsgBox("スライドのファイル保存が終了しました！", MsgBoxStyle.OkOnly, "動作終了")
         Gr01.Dispose()
+        Pic.Dispose()
     End Sub
 
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
@@ -1118,6 +1123,10 @@ Public Class FL3DPos7
                     Ymb = e.Y
                     Xmouse(1) = Xmb
                     Ymouse(1) = Ymb
+                    Xmd = Xmb
+                    Ymd = Ymb
+                    Xmouse(2) = Xmb
+                    Ymouse(2) = Ymb
                     KmouseDrag = 1
                 End If
             End If
@@ -1144,6 +1153,8 @@ Public Class FL3DPos7
                     End If
                     Xmb = e.X
                     Ymb = e.Y
+                    Xmouse(1) = Xmd
+                    Ymouse(1) = Ymd
                     Xmouse(2) = Xmb
                     Ymouse(2) = Ymb
                     ' Keeps Xmouse(1) ≤ Xmouse(2) and Ymouse(1) ≤ Ymouse(2), whichever way the
@@ -1255,7 +1266,7 @@ Public Class FL3DPos7
                 Yl0 = Ymouse(1)
                 Xl1 = Xmouse(2)
                 Yl1 = Ymouse(2)
-                If e.Button = Windows.Forms.MouseButtons.Left Then      'マウスの左ボタンが押された
+                If e.Button = Windows.Forms.MouseButtons.Left And KmouseDrag > 1 Then      'マウスの左ボタンでドラッグした
                     Kxx = CInt(MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大"))
                     If Kxx = MsgBoxResult.Yes Then
                         'はい

@@ -53,6 +53,7 @@ Public Class FL3DPos8
     Dim Ym1 As Single
     Dim Xmb As Single         '基準となるマウスのX座標
     Dim Ymb As Single         '基準となるマウスのY座標
+    Dim Xmd, Ymd As Single    'ボタンを押した点（矩形の起点）
     Dim Xmove As Single       'ピクチャーの移動量
     Dim Ymove As Single
     Dim XYfocus As Rectangle  'フォーカス矩形領域
@@ -203,6 +204,7 @@ Public Class FL3DPos8
         DrawAreaSet()
         ' The bitmap is recreated after the resize and DrawAreaSet so it matches the new picture
         ' size.
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
 
@@ -260,6 +262,7 @@ Public Class FL3DPos8
         If Mstat = 0 Then
             Do
                 stbf = fstr.ReadLine()
+                If stbf Is Nothing Then fstr.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
             Loop Until stbf = "＊＊ 速度・圧力等の出力 ＊＊"
 
             stbf = fstr.ReadLine()
@@ -286,6 +289,7 @@ Public Class FL3DPos8
         Else
             Do
                 stbf = fstr.ReadLine()
+                If stbf Is Nothing Then fstr.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
                 buf1 = stbf.Split(", ")
             Loop Until buf1(0) = "＜時間メッシュ番号、時間＞" AndAlso CInt(buf1(1)) = kset
 
@@ -325,6 +329,7 @@ Public Class FL3DPos8
 
         Do
             stbf = fstr.ReadLine()
+            If stbf Is Nothing Then fstr.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
         Loop Until stbf = "＊＊ 節点の結果出力 ＊＊"
 
         ' This layout has one more leading field, so u, v, w, p are fields 2 to 5. ShearSt stays
@@ -441,6 +446,8 @@ Public Class FL3DPos8
         stbf = stbf & "    Y座標 " & Str(AxisMin(2)) & "～" & Str(AxisMax(2))
         stbf = stbf & "    Z座標 " & Str(AxisMin(3)) & "～" & Str(AxisMax(3))
         gr.DrawString(stbf, fontOut, fBrush, 10, 10)
+        fontOut.Dispose()
+        fBrush.Dispose()
         '要素別に表示
         SurfaceDraw(gr, KE1, KE2, 1)
 
@@ -1098,8 +1105,8 @@ Public Class FL3DPos8
         Dim sumA, sumq, QSN As Single
 
         ' snbuf must be unit length. sumq is then the signed distance of vabuf from the plane
-        ' through abuf with normal snbuf, and vpbuf = vabuf − |sumq|·snbuf. Example: n=(0,0,1),
-        ' A=(0,0,0), V=(1,2,3) give sumq=3 and vpbuf=(1,2,0).
+        ' through abuf with normal snbuf, and vpbuf = vabuf − sumq·snbuf on either side. Example:
+        ' n=(0,0,1), A=(0,0,0), V=(1,2,3) give sumq=3 and vpbuf=(1,2,0); V=(1,2,-3) gives the same.
         sumA = 0.0#
         For ihen = 1 To 3
             sumA = sumA - snbuf(ihen) * abuf(ihen)
@@ -1111,7 +1118,7 @@ Public Class FL3DPos8
         Next ihen
         sumq = sumq + sumA
 
-        QSN = System.Math.Abs(sumq)
+        QSN = sumq
         For ihen = 1 To 3
             vpbuf(ihen) = vabuf(ihen) - QSN * snbuf(ihen)
         Next ihen
@@ -1147,6 +1154,10 @@ Public Class FL3DPos8
                         Ymb = e.Y
                         Xmouse(1) = Xmb
                         Ymouse(1) = Ymb
+                        Xmd = Xmb
+                        Ymd = Ymb
+                        Xmouse(2) = Xmb
+                        Ymouse(2) = Ymb
                         KmouseDrag = 1
                     End If
                 End If
@@ -1156,6 +1167,8 @@ Public Class FL3DPos8
                     '移動処理の初期座標記録
                     Xm0 = e.X
                     Ym0 = e.Y
+                    Xm1 = e.X
+                    Ym1 = e.Y
                 End If
 
         End Select
@@ -1204,6 +1217,8 @@ Public Class FL3DPos8
                         End If
                         Xmb = e.X
                         Ymb = e.Y
+                        Xmouse(1) = Xmd
+                        Ymouse(1) = Ymd
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
                         If Xmouse(1) > Xmouse(2) Then
@@ -1385,7 +1400,7 @@ Public Class FL3DPos8
                     Kdsave(ke) = KdrawElem(ke)
                 Next ke
 
-                If KeyCtrl > 0 Then
+                If KeyCtrl > 0 And KmouseDrag > 1 Then
                     '外部面領域作用力の計算表示
                     '---表示する境界領域の設定の成否
 
@@ -1400,6 +1415,7 @@ Public Class FL3DPos8
 
                             KdrawOut = 0
                             Label8.Text = ""
+                            gr.Dispose()
                             Exit Sub
                         End If
                         KdrawOut = 1
@@ -1417,7 +1433,7 @@ Public Class FL3DPos8
                         Call ReDrawExe()
                     End If
                     KeyCtrl = 0
-                Else
+                ElseIf KeyCtrl = 0 And KmouseDrag > 1 Then
                     stbf = "選択領域を拡大しますか？"
                     ibuf = MsgBox(stbf, MsgBoxStyle.YesNo, "画像の拡大")
 
@@ -1449,6 +1465,7 @@ Public Class FL3DPos8
                         InitFlag = 0
                         KparamChange = 1
 
+                        PicImage.Dispose()
                         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                         InitDrawExe()
                     End If
@@ -1702,6 +1719,7 @@ Public Class FL3DPos8
         PictureBox1.Size = New Size(ClientSize.Width - 232, ClientSize.Height - 176)
         InitFlag = 2
         KparamChange = 1
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         PictureBox1.Image = PicImage
         Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)

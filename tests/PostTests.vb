@@ -116,6 +116,20 @@ Public Class PostTests
         For Each f In forms : f.Close() : Next
     End Sub
 
+    ''' 図の上のマウス操作（PictureBox1 のイベント）
+    Private Shared Sub Mouse(f As Form, ev As String, x As Integer, y As Integer)
+        f.GetType().GetMethod("PictureBox1_" & ev, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Nothing, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+    End Sub
+
+    ''' 左上へのドラッグの枠は押した点から、ドラッグなしのクリックでは拡大を尋ねない
+    Private Shared Sub DragAndClick(view As Form)
+        Mouse(view, "MouseDown", 300, 300) : Mouse(view, "MouseMove", 200, 200) : Mouse(view, "MouseMove", 220, 210)
+        Assert.Equal({0, 220, 300, 0, 210, 300}, FL3DCom.Xmouse.Concat(FL3DCom.Ymouse).Select(Function(v) CInt(v)))
+        Assert.Single(ModalAnswer.Run(DialogResult.No, Sub() Mouse(view, "MouseUp", 220, 210)))
+        Mouse(view, "MouseDown", 250, 250)
+        Assert.Empty(ModalAnswer.Run(DialogResult.No, Sub() Mouse(view, "MouseUp", 250, 250)))
+    End Sub
+
     <Fact>
     Public Sub HeaderWrittenBySolverIsReadBack()
         For Each unsteady In {True, False}
@@ -250,6 +264,77 @@ Public Class PostTests
         Assert.False(File.Exists(jpg & "_0002.jpg"))
         p4.Close()
         f4.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ZoomFrameStartsAtThePressPointInEveryView()
+        Dim opened As List(Of Form) = Nothing
+        Prepare(1)
+        For Each kind In {0, 6}
+            RunPost(kind, DialogResult.OK, opened)
+            Btn(Assert.Single(opened.OfType(Of FL3DPos5)()), "Button1").PerformClick()
+            Dim view As Form = If(kind = 6, CType(Application.OpenForms.OfType(Of FL3DPos8)().Single(), Form), Application.OpenForms.OfType(Of FL3DPos7)().Single())
+            DragAndClick(view)
+            view.Close()
+        Next
+        RunPost(3, DialogResult.OK, opened)
+        Btn(Assert.Single(opened.OfType(Of FL3DPos1)()), "Button1").PerformClick()
+        Dim f2 = Application.OpenForms.OfType(Of FL3DPos2)().Single()
+        Btn(f2, "Button1").PerformClick()
+        Dim p4 = Application.OpenForms.OfType(Of FL3DPos4)().Single()
+        DragAndClick(p4)
+        ' 拡大してから「前の描画」で全要素の図に戻る
+        Mouse(p4, "MouseDown", 10, 10) : Mouse(p4, "MouseMove", 700, 440)
+        ModalAnswer.Run(DialogResult.Yes, Sub() Mouse(p4, "MouseUp", 700, 440))
+        Btn(p4, "Button6").PerformClick()
+        Assert.Equal({1, FL3DCom.Nelem}, {FL3DCom.KE1, FL3DCom.KE2})
+        p4.Close() : f2.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ForceOnInletTakesNoViscousPartAlongTheNormal()
+        Prepare(0)
+        Dim opened As List(Of Form) = Nothing
+        RunPost(6, DialogResult.OK, opened)
+        Dim f8 = Assert.Single(opened.OfType(Of FL3DPos8)())
+        ReDim FL3DCom.KAppSide(FL3DCom.Nelem, 6)
+        FL3DCom.KAppSide(1, 2) = 1                     ' 入口 z=0 の面（1×1、圧力 9.876543×2+0.1）、流れは面の内側へ
+        Dim args() As Object = {0, New Single(3) {}}
+        f8.GetType().GetMethod("OutForceCalc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f8, args)
+        Dim force = CType(args(1), Single())
+        Assert.True(Math.Abs(Math.Abs(force(3)) - 19.853086) < 0.001, String.Join(" ", force))
+        CloseAll(opened)
+    End Sub
+
+    <Fact>
+    Public Sub ResultFileLackingItsMarkersIsReportedNotReadForever()
+        Dim dog As New Threading.Timer(Sub(o) Environment.FailFast("結果ファイルの読み込みが終わらない"), Nothing, 60000, -1)
+        Const msg = "結果データファイルを読み込めません！"
+        Dim opened As List(Of Form) = Nothing
+        Prepare(0)
+        FL3DCom.IncVisc = 0 : FL3DCom.DfileOutputU(FL3DCom.Fm)     ' 非粘性のデータに粘性流の書式の結果ファイル
+        Assert.Contains(msg, RunPost(5, DialogResult.OK, opened))
+        Assert.Contains(msg, RunPost(4, DialogResult.OK, opened))
+        For Each unsteady In {False, True}
+            If unsteady Then
+                Prepare(1)                                             ' 出力時間メッシュ数 2、時間メッシュ 2 の結果なし
+                Dim lines = File.ReadAllLines(FL3DCom.Fy)
+                File.WriteAllLines(FL3DCom.Fy, lines.Take(Array.FindIndex(lines, Function(l) l.StartsWith("＜時間メッシュ番号、時間＞, 2")) - 1))
+            End If
+            RunPost(1, DialogResult.OK, opened)
+            Dim f1 = Assert.Single(opened.OfType(Of FL3DPos1)())
+            Assert.Contains(msg, ModalAnswer.Run(DialogResult.OK, Sub() Btn(f1, "Button1").PerformClick()))
+            Application.DoEvents()
+            Assert.Empty(Application.OpenForms.OfType(Of FL3DPos2)())
+        Next
+        RunPost(6, DialogResult.OK, opened)
+        Assert.Contains(msg, ModalAnswer.Run(DialogResult.OK, Sub() Btn(Assert.Single(opened.OfType(Of FL3DPos5)()), "Button1").PerformClick()))
+        Application.DoEvents()
+        Dim f8 = Application.OpenForms.OfType(Of FL3DPos8)().Single()
+        Assert.True(f8.IsDisposed)
+        ' Mono は Load の途中で閉じた画面を OpenForms に残す
+        Application.OpenForms.GetType().GetMethod("Remove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Application.OpenForms, {f8})
+        dog.Dispose()
     End Sub
 
 End Class
