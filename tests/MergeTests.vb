@@ -52,6 +52,19 @@ Public Class MergeTests
         Assert.Equal(1, FL3DCom.NboundS)
         Assert.Equal(1, FL3DCom.KsurfRest(1, 2))
     End Sub
+    ''' 入口速度・圧力の読み込み（FL3DDat4）をファイル一つ差し替えて実行し、出たメッセージを返す。
+    ''' 拒否されたときは固定も変更フラグも変わらない
+    Private Shared Function InletRun(box As String, fname As String) As List(Of String)
+        FL3DCom.KdataChange = 0
+        Dim f As New FL3DDat4()
+        f.Show()
+        Ctl(f, box).Text = fname
+        Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
+        Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
+        If Not f.IsDisposed Then f.Close()
+        Return seen
+    End Function
+
     ' A data file of another format, another element kind or no viscosity stops the job at its
     ' message: no save is offered and the current fixes stay.
     <Fact>
@@ -64,14 +77,7 @@ Public Class MergeTests
             Dim p = c.Split("|"c), bad = CType(lines.Clone(), String())
             bad(CInt(p(0))) = p(1)
             File.WriteAllLines(fbad, bad)
-            FL3DCom.KdataChange = 0
-            Dim f As New FL3DDat4()
-            f.Show()
-            f.TextBox1.Text = fbad
-            Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
-            Assert.Equal({p(2)}, seen)
-            Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
-            If Not f.IsDisposed Then f.Close()
+            Assert.Equal({p(2)}, InletRun("TextBox1", fbad))
         Next
     End Sub
 
@@ -86,14 +92,7 @@ Public Class MergeTests
         For Each c In {"0|解析結果ファイルに速度・圧力等の出力がありません！", "3|解析結果ファイルの節点数が足りません！"}
             Dim p = c.Split("|"c)
             File.WriteAllLines(fy, lines.Take(at + CInt(p(0))))
-            FL3DCom.KdataChange = 0
-            Dim f As New FL3DDat4()
-            f.Show()
-            f.TextBox2.Text = fy
-            Dim seen = ModalAnswer.Run(DialogResult.No, Sub() f.Button1.PerformClick())
-            Assert.Equal({p(1)}, seen)
-            Assert.Equal({0, 0}, {FL3DCom.NboundP, FL3DCom.KdataChange})
-            f.Close()
+            Assert.Equal({p(1)}, InletRun("TextBox2", fy))
         Next
     End Sub
 End Class
