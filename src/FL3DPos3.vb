@@ -587,7 +587,7 @@ Public Class FL3DPos3
         ElseIf KmouseDrag > 0 Then
             '部分拡大
             KindRot = 0
-            Call ViewZoom(PictureBox1, k)
+            If KmouseDrag > 1 Then Call ViewZoom(PictureBox1, k) 'ドラッグなしのクリックでは尋ねない
             If k > 0 Then
                 Nstore = Nstore + 1
                 KmouseDrag = 1

@@ -289,6 +289,21 @@ Public Class PostTests
         Btn(p4, "Button6").PerformClick()
         Assert.Equal({1, FL3DCom.Nelem}, {FL3DCom.KE1, FL3DCom.KE2})
         p4.Close() : f2.Close()
+        Prepare(0)                                  ' 定常の図（FL3DPos6、FL3DPos3）もクリックだけでは尋ねない
+        For Each kind In {0, 1}
+            RunPost(kind, DialogResult.OK, opened)
+            Dim v As Form = opened.OfType(Of FL3DPos6)().SingleOrDefault()
+            If kind = 1 Then
+                Btn(Assert.Single(opened.OfType(Of FL3DPos1)()), "Button1").PerformClick()
+                f2 = Application.OpenForms.OfType(Of FL3DPos2)().Single()
+                Btn(f2, "Button1").PerformClick()
+                v = Application.OpenForms.OfType(Of FL3DPos3)().Single()
+            End If
+            Mouse(v, "MouseDown", 250, 250)
+            Assert.Empty(ModalAnswer.Run(DialogResult.No, Sub() Mouse(v, "MouseUp", 250, 250)))
+            v.Close()
+        Next
+        f2.Close()
     End Sub
 
     <Fact>
