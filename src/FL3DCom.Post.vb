@@ -2,6 +2,15 @@ Imports System.IO
 
 Partial Module FL3DCom
 
+    '***** 結果ファイルが探す行の前で終わったとき *****
+    ' Closes the reader and says so. A view that has nothing to show passes itself, and it closes
+    ' once the event that read the file has ended.
+    Public Sub ResultFileError(ByVal sr As StreamReader, Optional ByVal frm As Form = Nothing)
+        sr.Close()
+        MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+        If frm IsNot Nothing Then frm.BeginInvoke(New MethodInvoker(AddressOf frm.Close))
+    End Sub
+
     '***** 計算結果ファイルのヘッダ（計算条件）の読込み *****
     ' The header is the part ResFile1U writes: line 1 (inverse analysis or not), the title, the
     ' input file and the label,value lines of the run conditions, up to the first ruled line or

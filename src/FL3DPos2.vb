@@ -7,7 +7,7 @@ Public Class FL3DPos2
         ' The marker line must be in the file. The line after it is a header that gets skipped
         ' before the Npoint data rows.
         Do While sr1.ReadLine <> "＊＊ 節点の結果出力 ＊＊"
-            If sr1.EndOfStream Then sr1.Close() : MsgBox("結果データファイルを読み込めません！", , "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+            If sr1.EndOfStream Then ResultFileError(sr1, Me) : Exit Sub
         Loop
         fs1 = sr1.ReadLine
         VarData2U(z1, z2, sr1)
@@ -25,7 +25,7 @@ Public Class FL3DPos2
         '
         Do
             line = sr1.ReadLine
-            If line Is Nothing Then sr1.Close() : MsgBox("結果データファイルを読み込めません！", , "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+            If line Is Nothing Then ResultFileError(sr1, Me) : Exit Sub
             ss1 = line
             split = ss1.Split(","c)
         Loop While split(0) <> "解析種類（0:定常、1:非定常）"
@@ -61,11 +61,11 @@ Public Class FL3DPos2
             ' and 4 come from the shear block that follows the marker.
             If Kvalue < 3 Or Kvalue = 5 Then
                 Do While sr1.ReadLine <> "＊＊ 速度・圧力等の出力 ＊＊"
-                    If sr1.EndOfStream Then sr1.Close() : MsgBox("結果データファイルを読み込めません！", , "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+                    If sr1.EndOfStream Then ResultFileError(sr1, Me) : Exit Sub
                 Loop
             Else
                 Do While sr1.ReadLine <> "＊＊ 剪断速度等の出力 ＊＊"
-                    If sr1.EndOfStream Then sr1.Close() : MsgBox("結果データファイルを読み込めません！", , "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+                    If sr1.EndOfStream Then ResultFileError(sr1, Me) : Exit Sub
                 Loop
             End If
             '

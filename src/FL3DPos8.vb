@@ -262,7 +262,7 @@ Public Class FL3DPos8
         If Mstat = 0 Then
             Do
                 stbf = fstr.ReadLine()
-                If stbf Is Nothing Then fstr.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+                If stbf Is Nothing Then ResultFileError(fstr, Me) : Exit Sub
             Loop Until stbf = "＊＊ 速度・圧力等の出力 ＊＊"
 
             stbf = fstr.ReadLine()
@@ -289,7 +289,7 @@ Public Class FL3DPos8
         Else
             Do
                 stbf = fstr.ReadLine()
-                If stbf Is Nothing Then fstr.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+                If stbf Is Nothing Then ResultFileError(fstr, Me) : Exit Sub
                 buf1 = stbf.Split(", ")
             Loop Until buf1(0) = "＜時間メッシュ番号、時間＞" AndAlso CInt(buf1(1)) = kset
 
@@ -329,7 +329,7 @@ Public Class FL3DPos8
 
         Do
             stbf = fstr.ReadLine()
-            If stbf Is Nothing Then fstr.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : BeginInvoke(New MethodInvoker(AddressOf Close)) : Exit Sub
+            If stbf Is Nothing Then ResultFileError(fstr, Me) : Exit Sub
         Loop Until stbf = "＊＊ 節点の結果出力 ＊＊"
 
         ' This layout has one more leading field, so u, v, w, p are fields 2 to 5. ShearSt stays

@@ -20,7 +20,7 @@ Public Class FL3DPost
         '最大・最小値データのヘッダを探す
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
         Loop While str1 <> "＜最大・最小値データ＞"
         CalcRes = CalcRes & Cr & str1
 
@@ -36,7 +36,7 @@ Public Class FL3DPost
 
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
         Loop While str1 <> "［流入側合計］"
         CalcRes = CalcRes & Cr & str1
 
@@ -78,7 +78,7 @@ Public Class FL3DPost
                 '時刻データのヘッダを探す
                 Do
                     str1 = fp.ReadLine
-                    If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+                    If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
                 Loop While str1 <> "［流入側合計］"
             Next
             CalcRes = CalcRes & Cr & str1
@@ -95,7 +95,7 @@ Public Class FL3DPost
         '最大値データのヘッダを探す
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
         Loop While str1 <> "＜最大値データ＞"
         CalcRes = CalcRes & Cr & str1
 
@@ -119,7 +119,7 @@ Public Class FL3DPost
 
             Do
                 str1 = fp.ReadLine
-                If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+                If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
             Loop While str1 <> "［流入側合計］"
             CalcRes = CalcRes & Cr & str1
             For i = 1 To 7
@@ -182,7 +182,7 @@ Public Class FL3DPost
         ' KindFlow.
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
             If str1 = "ニュートン流" Then
                 KindFlow = 0
                 Exit Do
@@ -206,7 +206,7 @@ Public Class FL3DPost
         '壁面の自動設定
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
             If str1 = "壁面の自動設定有" Then
                 KindWall = 0
                 Exit Do
@@ -219,7 +219,7 @@ Public Class FL3DPost
         '対流項
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
             If str1 = "対流項なし" Then
                 Kconv = 0
                 Exit Do
@@ -235,13 +235,13 @@ Public Class FL3DPost
             ' here. Steady files count it after the maximum rows.
             Do
                 str1 = fp.ReadLine
-                If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+                If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
             Loop While str1 <> "＊＊ 要素面の流出入量の出力 ＊＊"
             str1 = fp.ReadLine
             Nside = 0
             Do
                 str1 = fp.ReadLine
-                If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+                If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
                 strings = str1.Split(",")
                 ' A row whose first field has 7 or more characters ends the side table. Only the
                 ' rows before it are counted into Nside.
@@ -254,7 +254,7 @@ Public Class FL3DPost
         '最大値データ
         Do
             str1 = fp.ReadLine
-            If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+            If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
         Loop While str1 <> "＜最大値データ＞"
         str1 = fp.ReadLine
         str1 = fp.ReadLine
@@ -283,7 +283,7 @@ Public Class FL3DPost
             Nside = 0
             Do
                 str1 = fp.ReadLine
-                If str1 Is Nothing Then fp.Close() : MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
+                If str1 Is Nothing Then ResultFileError(fp) : Exit Sub
                 strings = str1.Split(",")
                 If Len(strings(0)) >= 7 Then Exit Do
                 Nside = Nside + 1
