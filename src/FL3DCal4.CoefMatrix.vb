@@ -544,16 +544,16 @@ Partial Public Class FL3DCal4
         Dim RESULT As Single
         Dim FLiq(3) As Single
         Dim VC2(3) As Single
-        Dim xmin(3), xmax(3) As Single
+        Dim xmax(3), xmin(3) As Single
 
         VMax = VMaxCalc()
         RU = FL3DCom.Rmyu / FL3DCom.Rou
-        Call FL3DCom.AxisCheckS(xmin, xmax)
-        ' VPr is the smallest of xmin(k) − xmax(k) over the three axes.
-        VPr = xmin(1) - xmax(1)
-        VC = xmin(2) - xmax(2)
+        Call FL3DCom.AxisCheckS(xmax, xmin)
+        ' VPr is the smallest of xmax(k) − xmin(k) over the three axes.
+        VPr = xmax(1) - xmin(1)
+        VC = xmax(2) - xmin(2)
         If VC < VPr Then VPr = VC
-        VC = xmin(3) - xmax(3)
+        VC = xmax(3) - xmin(3)
         If VC < VPr Then VPr = VC
         ' Th = VMax·VPr/(Rmyu/Rou).
         Th = VMax * VPr / RU
