@@ -368,7 +368,7 @@ Partial Public Class FL3DCal4
                             ForceB(iv, 3) = ForceB(iv, 3) + Sden * FL3DCom.WEb(jv)
                             DshpXY = FL3DCom.Dx(iv) * FL3DCom.Dx(jv) + FL3DCom.Dy(iv) * FL3DCom.Dy(jv) + FL3DCom.Dz(iv) * FL3DCom.Dz(jv)
                             ' The factor 0.5 on the left side is paired with the same term
-                            ' subtracted on ForceB at 350–352. Changing one factor without the
+                            ' subtracted on ForceB just below. Changing one factor without the
                             ' other breaks the split.
                             DCoef1 = 0.5 * Vis * DshpXY * DVJP
                             Bkx(iv, jv) = Bkx(iv, jv) + DCoef1
