@@ -145,14 +145,13 @@ Partial Public Class FL3DCal4
                             Hx(iv, jv) = Hx(iv, jv) + p1 * FL3DCom.Dx(jv)
                             Hy(iv, jv) = Hy(iv, jv) + p1 * FL3DCom.Dy(jv)
                             Hz(iv, jv) = Hz(iv, jv) + p1 * FL3DCom.Dz(jv)
-                            Dui = DiSum(jv)
                             p2 = FL3DCom.Shape(iv) * DVJP
                             Hsx(iv, jv) = Hsx(iv, jv) + p2 * FL3DCom.Dx(jv)
                             Hsy(iv, jv) = Hsy(iv, jv) + p2 * FL3DCom.Dy(jv)
                             Hsz(iv, jv) = Hsz(iv, jv) + p2 * FL3DCom.Dz(jv)
                             ' Pressure-stabilisation viscous term: minus TauPS·Vis/Rou times grad
                             ' N_i times Laplacian N_j.
-                            p2 = -TauPS * Vis * Dui * DVJP / FL3DCom.Rou
+                            p2 = -TauPS * Vis * DiSum(jv) * DVJP / FL3DCom.Rou
                             Hsx(iv, jv) = Hsx(iv, jv) + FL3DCom.Dx(iv) * p2
                             Hsy(iv, jv) = Hsy(iv, jv) + FL3DCom.Dy(iv) * p2
                             Hsz(iv, jv) = Hsz(iv, jv) + FL3DCom.Dz(iv) * p2

@@ -318,7 +318,7 @@ Partial Public Class FL3DCal4
         '   /
         '   / ***  Velocity Preparing ***
         '   /
-        Dim Ib, Lcmp, M, N, NA, npp, Nppa, Nppb, Nppc, mkinc As Integer
+        Dim Ib, Lcmp, M, N, npp, Nppa, Nppb, Nppc, mkinc As Integer
         If (KindElem = 0) Then mkinc = 20
         N = 0
         For Ib = 1 To mkinc
@@ -356,8 +356,7 @@ Partial Public Class FL3DCal4
             Next Nppb
             For Nppc = 0 To 3
                 N += 1
-                NA = Nppa + Nppc
-                NPrefer(N) = Lcomp(NA)
+                NPrefer(N) = Lcomp(Nppa + Nppc)
             Next Nppc
             For Nppb = 1 To 9
                 PDE(Ib, Nppb) = PDVel(npp, Nppb)
@@ -438,7 +437,7 @@ Partial Public Class FL3DCal4
         '   /
         Dim dipre(3), dipret(3), dipretb(3), EK_part(20) As Double
         Dim aa, es, visc As Double
-        Dim sp, sumes, sumet, uvw, wrk, wrko, wrkt, wrkc, wrks, wrk2, wrk3, wrk5 As Double
+        Dim sp, sumes, sumet, uvw, wrk, wrkt, wrkc, wrks, wrk2, wrk3, wrk5 As Double
         Dim ssp As Double
         Dim izsm0 As Integer
         Dim N, I, IA, Iv, JA, Jv As Integer
@@ -550,7 +549,6 @@ Partial Public Class FL3DCal4
                             Hx(Iv, L) += wrk * Dx(L)
                             Hy(Iv, L) += wrk * Dy(L)
                             Hz(Iv, L) += wrk * Dz(L)
-                            wrko = EK_part(L)
                             '   / *** SUPG term related to Velocity [kl1 = 2] ***
                             wrks = Shape(Iv) * aa
                             Hsx(Iv, L) += wrks * Dx(L)
@@ -558,7 +556,7 @@ Partial Public Class FL3DCal4
                             Hsz(Iv, L) += wrks * Dz(L)
                             ' The negative sign makes the viscous SUPG contribution reduce the
                             ' pressure-row coupling.
-                            wrks = -TauPS * visc * wrko * aa / Rou
+                            wrks = -TauPS * visc * EK_part(L) * aa / Rou
                             Hsx(Iv, L) += Dx(Iv) * wrks
                             Hsy(Iv, L) += Dy(Iv) * wrks
                             Hsz(Iv, L) += Dz(Iv) * wrks
