@@ -15,8 +15,8 @@ Partial Public Class FL3DCal4
         Dim n, nb, n0, n1, i1, ns, ke1, ke2, jj, j1, j2, k, n2 As Integer
         Dim detJaco, vel As Double
         Dim pgx(3), RJac, g0, g1 As Double
-        Dim BM, BN(2, 3), vecI, vecN(2, 3), vecL(3), vecTsum As Double
-        Dim cosalf As Double
+        Dim BM, BN(2, 3), vecN(2, 3), ugp, vgp, wgp As Double
+        Dim velcut As Double
         Dim s0, s1, vel1, vel0, areaout, areain, flout, flin As Single
         Dim velout, velin As Single
         Dim zb As String
@@ -31,7 +31,7 @@ Partial Public Class FL3DCal4
         End If
         ' Faces whose mean normal velocity does not exceed 1e-5 of velmax are ignored; velmax 2.0
         ' gives a cutoff of 2e-5.
-        cosalf = velmax * 0.00001
+        velcut = velmax * 0.00001
         For ke = 1 To Nelem
             KdrawElem(ke) = 1
         Next ke
@@ -113,9 +113,9 @@ Partial Public Class FL3DCal4
                             Call JacobElem2S(1, ke, k2, detJaco, nsurf)
                             ' Velocities at Gauss point k2 are read now, from the unshifted
                             ' evaluation; the shifted calls below pass the same k2 to JacobElem2S.
-                            vecTsum = UG(k2)
-                            vecI = VG(k2)
-                            vecL(3) = WG(k2)
+                            ugp = UG(k2)
+                            vgp = VG(k2)
+                            wgp = WG(k2)
                             RJac = 0
                             For k = 1 To 3
                                 BM = RinvJ(k, k1p)
@@ -188,16 +188,16 @@ Partial Public Class FL3DCal4
                             For k = 1 To 3
                                 vecN(1, k) = vecN(1, k) / BM
                             Next k
-                            vel = vecTsum * vecN(1, 1) + vecI * vecN(1, 2)
-                            vel = vel + vecL(3) * vecN(1, 3)
+                            vel = ugp * vecN(1, 1) + vgp * vecN(1, 2)
+                            vel = vel + wgp * vecN(1, 3)
                             s1 = s1 + vel * RJac
                         Next j2
                     Next j1
                 End If
                 vel0 = s1 / s0
                 ' Written as Not (… > …) so that a NaN from s0 = 0 is skipped too, along with
-                ' faces whose mean normal velocity is within cosalf.
-                If Not (Math.Abs(vel0) > cosalf) Then Continue For
+                ' faces whose mean normal velocity is within velcut.
+                If Not (Math.Abs(vel0) > velcut) Then Continue For
                 If kout > 0 Then
                     zb = Str(ke)
                     zb = zb & ",  " & Str(ksurf)
