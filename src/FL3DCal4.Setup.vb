@@ -696,7 +696,7 @@ Partial Public Class FL3DCal4
         Dim I As Integer
         Dim Count As Integer
         Dim NErrMax As Integer
-        Dim Avg As Single
+        Dim ErrSample As Single
 
         NErrMax = 10000
         Count = 0
@@ -704,17 +704,17 @@ Partial Public Class FL3DCal4
         Do
 
             'Forward
-            Avg = 0
+            ErrSample = 0
             Dim fvalue As Single
             Error_Renamed = 0
             For I = 1 To Ndata
                 fvalue = Forward(I)
                 OutLearn(I, fvalue)
                 MidLearn(I, fvalue)
-                ' Avg is one sample's absolute error, taken before that sample's update;
+                ' ErrSample is one sample's absolute error, taken before that sample's update;
                 ' Error_Renamed keeps the maximum over the pass.
-                Avg = Math.Abs(fvalue - TfZ(I))
-                If Avg > Error_Renamed Then Error_Renamed = Avg
+                ErrSample = Math.Abs(fvalue - TfZ(I))
+                If ErrSample > Error_Renamed Then Error_Renamed = ErrSample
             Next
             Count = Count + 1
         Loop Until Error_Renamed < EpsAI Or Count = NErrMax
