@@ -14,7 +14,7 @@ Partial Public Class FL3DCal4
 		Dim jv, lq As Integer
 		Dim iq, nq As Integer
 		Dim Coef, SumC, CoefP As Double
-		Dim AreaG, APOS2, BETA As Double
+		Dim eta, xi, zeta As Double
 		Dim DETJ, DVJP As Double
 		Dim p1, p2 As Double
 		Dim DshpX, DshpY, DshpZ As Double
@@ -23,7 +23,7 @@ Partial Public Class FL3DCal4
 		Dim PDvis, Srate, Dui As Double
 		Dim Sden As Double
 		Dim Sds As Double
-		Dim teue As Double
+		Dim TempG As Double
 		Dim sumP(3), dpt(3), spt(3) As Double
 		Dim DiSum(20) As Double
 		
@@ -31,17 +31,17 @@ Partial Public Class FL3DCal4
 		' Ngaus^3.
 		mq = 0
 		For jq = 1 To FL3DCom.Ngaus
-			AreaG = FL3DCom.PosGaus(jq)
+			eta = FL3DCom.PosGaus(jq)
 			For kq = 1 To FL3DCom.Ngaus
-				APOS2 = FL3DCom.PosGaus(kq)
+				xi = FL3DCom.PosGaus(kq)
 				For lq = 1 To FL3DCom.Ngaus
-					BETA = FL3DCom.PosGaus(lq)
+					zeta = FL3DCom.PosGaus(lq)
 					mq = mq + 1
 					' ShapeFunc runs before JacobElem at each point, and ShapeFunc2 runs after it.
 					' The derivative arrays used below all come from these three calls.
-					Call FL3DCom.ShapeFunc(1, AreaG, APOS2, BETA)
+					Call FL3DCom.ShapeFunc(1, eta, xi, zeta)
 					Call FL3DCom.JacobElem(ie, 1, mq, DETJ)
-					Call FL3DCom.ShapeFunc2(AreaG, APOS2, BETA)
+					Call FL3DCom.ShapeFunc2(eta, xi, zeta)
 					' DVJP is the volume weight: det J times the three one-dimensional weights.
 					' For example, DETJ = 0.125 with each weight 1 gives 0.125.
 					DVJP = DETJ * FL3DCom.WeightG(jq) * FL3DCom.WeightG(kq) * FL3DCom.WeightG(lq)
@@ -54,11 +54,11 @@ Partial Public Class FL3DCal4
 						' value it already holds.
 						If FL3DCom.Kvisc < 4 Then Call ShearRate(PDvis, DETJ, Srate)
 						If FL3DCom.KindTherm = 0 Then
-							teue = FL3DCom.Tempi
+							TempG = FL3DCom.Tempi
 						Else 
-							teue = FL3DCom.TG(mq)
+							TempG = FL3DCom.TG(mq)
 						End If
-						Call FL3DCom.ViscEqua(Vis, Srate, teue)
+						Call FL3DCom.ViscEqua(Vis, Srate, TempG)
 					End If
 					For ja = 1 To 3
 						sumP(ja) = 0.0#
@@ -253,7 +253,7 @@ Partial Public Class FL3DCal4
         Dim jv, lq As Integer
         Dim iq, nq As Integer
         Dim Coef, SumC, CoefP As Double
-        Dim AreaG, APOS2, BETA As Double
+        Dim eta, xi, zeta As Double
         Dim DETJ, DVJP As Double
         Dim p1, p2, p3 As Double
         Dim DshpX, DshpY, DshpZ As Double
@@ -262,32 +262,32 @@ Partial Public Class FL3DCal4
         Dim PDvis, Srate, Dui As Double
         Dim Sden As Double
         Dim Sds As Double
-        Dim teue As Double
+        Dim TempG As Double
         Dim sumP(3), dpt(3), spt(3) As Double
         Dim DiSum(20) As Double
 
         mq = 0
         For jq = 1 To FL3DCom.Ngaus
-            AreaG = FL3DCom.PosGaus(jq)
+            eta = FL3DCom.PosGaus(jq)
             For kq = 1 To FL3DCom.Ngaus
-                APOS2 = FL3DCom.PosGaus(kq)
+                xi = FL3DCom.PosGaus(kq)
                 For lq = 1 To FL3DCom.Ngaus
-                    BETA = FL3DCom.PosGaus(lq)
+                    zeta = FL3DCom.PosGaus(lq)
                     mq = mq + 1
-                    Call FL3DCom.ShapeFunc(1, AreaG, APOS2, BETA)
+                    Call FL3DCom.ShapeFunc(1, eta, xi, zeta)
                     Call FL3DCom.JacobElem(ie, 1, mq, DETJ)
-                    Call FL3DCom.ShapeFunc2(AreaG, APOS2, BETA)
+                    Call FL3DCom.ShapeFunc2(eta, xi, zeta)
                     DVJP = DETJ * FL3DCom.WeightG(jq) * FL3DCom.WeightG(kq) * FL3DCom.WeightG(lq)
 
                     Vis = FL3DCom.Rmyu
                     If kindvisc > 0 And FL3DCom.Kvisc > 0 Then
                         If FL3DCom.Kvisc < 4 Then Call ShearRate(PDvis, DETJ, Srate)
                         If FL3DCom.KindTherm = 0 Then
-                            teue = FL3DCom.Tempi
+                            TempG = FL3DCom.Tempi
                         Else
-                            teue = FL3DCom.TG(mq)
+                            TempG = FL3DCom.TG(mq)
                         End If
-                        Call FL3DCom.ViscEqua(Vis, Srate, teue)
+                        Call FL3DCom.ViscEqua(Vis, Srate, TempG)
                     End If
 
                     For ja = 1 To 3
