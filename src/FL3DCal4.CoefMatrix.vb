@@ -39,8 +39,8 @@ Partial Public Class FL3DCal4
 					mq = mq + 1
 					' ShapeFunc runs before JacobElem at each point, and ShapeFunc2 runs after it.
 					' The derivative arrays used below all come from these three calls.
-					Call FL3DCom.ShapeFunc(1, eta, xi, zeta)
-					Call FL3DCom.JacobElem(ie, 1, mq, DETJ)
+					Call FL3DCom.ShapeFunc(ShpFnc.eShapeFnc, eta, xi, zeta)
+					Call FL3DCom.JacobElem(ie, IJacobSw.Ijacob1Do, mq, DETJ)
 					Call FL3DCom.ShapeFunc2(eta, xi, zeta)
 					' DVJP is the volume weight: det J times the three one-dimensional weights.
 					' For example, DETJ = 0.125 with each weight 1 gives 0.125.
@@ -274,8 +274,8 @@ Partial Public Class FL3DCal4
                 For lq = 1 To FL3DCom.Ngaus
                     zeta = FL3DCom.PosGaus(lq)
                     mq = mq + 1
-                    Call FL3DCom.ShapeFunc(1, eta, xi, zeta)
-                    Call FL3DCom.JacobElem(ie, 1, mq, DETJ)
+                    Call FL3DCom.ShapeFunc(ShpFnc.eShapeFnc, eta, xi, zeta)
+                    Call FL3DCom.JacobElem(ie, IJacobSw.Ijacob1Do, mq, DETJ)
                     Call FL3DCom.ShapeFunc2(eta, xi, zeta)
                     DVJP = DETJ * FL3DCom.WeightG(jq) * FL3DCom.WeightG(kq) * FL3DCom.WeightG(lq)
 

@@ -81,8 +81,8 @@ Partial Public Class FL3DCal4
 							zeta = FL3DCom.PosGaus(k)
 							' ig numbers the Ngaus^3 points in i, j, k order for JacobElem.
 							ig = ig + 1
-							FL3DCom.ShapeFunc(1, xi, eta, zeta)
-							FL3DCom.JacobElem(ie, 1, ig, detJ)
+							FL3DCom.ShapeFunc(ShpFnc.eShapeFnc, xi, eta, zeta)
+							FL3DCom.JacobElem(ie, IJacobSw.Ijacob1Do, ig, detJ)
 							dv = detJ * FL3DCom.WeightG(i) * FL3DCom.WeightG(j) * FL3DCom.WeightG(k)
 							vol = vol + dv
 						Next k

@@ -109,7 +109,7 @@ Partial Public Class FL3DCal4
                             pgx(j) = PosGaus(j2)
                             g1 = pgx(j)
                             k2 = k2 + 1
-                            Call ShapeFunc(1, pgx(1), pgx(2), pgx(3))
+                            Call ShapeFunc(ShpFnc.eShapeFnc, pgx(1), pgx(2), pgx(3))
                             Call JacobElem2S(1, ke, k2, detJaco, nsurf)
                             ' Velocities at Gauss point k2 are read now, from the unshifted
                             ' evaluation; the shifted calls below pass the same k2 to JacobElem2S.
@@ -148,7 +148,7 @@ Partial Public Class FL3DCal4
                                                 pgx(j) = g1 + 0.01
                                         End Select
                                     End If
-                                    Call ShapeFunc(1, pgx(1), pgx(2), pgx(3))
+                                    Call ShapeFunc(ShpFnc.eShapeFnc, pgx(1), pgx(2), pgx(3))
                                     Call JacobElem2S(0, ke, k2, detJaco, nsurf)
                                     vecN(n, 1) = XG(k2)
                                     vecN(n, 2) = YG(k2)
@@ -307,7 +307,7 @@ Partial Public Class FL3DCal4
                     For j = 1 To Ngaus
                         pgx(j2) = PosGaus(j)
                         k = k + 1
-                        Call ShapeFunc(1, pgx(1), pgx(2), pgx(3))
+                        Call ShapeFunc(ShpFnc.eShapeFnc, pgx(1), pgx(2), pgx(3))
                         Call JacobElem2(ke, k, detJaco, nsurf)
                         RJac = 0
                         For i = 1 To 3
