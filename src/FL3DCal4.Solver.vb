@@ -11,7 +11,7 @@ Partial Public Class FL3DCal4
     Private Sub ResFile4()
 
         Dim Str2 As String
-        Dim str0, str1 As String
+        Dim str0 As String
         Dim CVar(8) As String
         Dim K As Integer
 
@@ -53,7 +53,7 @@ Partial Public Class FL3DCal4
     Private Sub ResFile4T()
 
         Dim Str2 As String
-        Dim str0, str1 As String
+        Dim str0 As String
         Dim CVar(8) As String
         Dim K As Integer
 
@@ -99,7 +99,7 @@ Partial Public Class FL3DCal4
 
         Dim i As Integer
         Dim kk As Integer
-        Dim kk2, k1, k2 As Integer
+        Dim kk2, k1 As Integer
         Dim j As Integer
         Dim jj, j2 As Integer
 
@@ -237,12 +237,11 @@ Partial Public Class FL3DCal4
     Private Sub Solver1(ByRef ierror As Integer, ByVal mh As Integer, ByVal nx As Integer)
 
         Dim str1 As String
-        Dim str0, Str2 As String
+        Dim str0 As String
         Dim i, j, k, j0, k0, k1, k2 As Integer
         Dim ii As Integer
         Dim a0, b0 As Double
         Dim cc() As Double
-        Dim cc0 As Double
 
         ReDim cc(mh)
         Dim g As System.Drawing.Graphics
@@ -319,9 +318,9 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Private Sub Solver1D(ByRef ierror As Integer, ByVal mh As Integer, ByVal k1 As Integer, ByVal k2 As Integer, ByVal nn As Integer)
 
-        Dim str0, Str2, str1 As String
+        Dim str0, str1 As String
         Dim j1, j2, kk, i, j, k, kk0 As Integer
-        Dim j0, k0, ii As Integer
+        Dim k0 As Integer
         Dim a0 As Double
         Dim cc() As Double
 
@@ -395,11 +394,11 @@ Partial Public Class FL3DCal4
     Private Sub Solver1SD(ByRef ierror As Integer, ByVal mh As Integer, ByVal k1 As Integer, ByVal k2 As Integer, _
                             ByVal nn As Integer)
 
-        Dim i, j, k, j1, k0, kk0, j0, ii As Integer
-        Dim j2, kk, i0 As Integer
+        Dim i, j, k, j1, k0, kk0, j0 As Integer
+        Dim kk, i0 As Integer
         Dim a0, b0 As Double
         Dim cc() As Double
-        Dim str0, Str2 As String
+        Dim str0 As String
         Dim str1 As String
 
         Dim g As System.Drawing.Graphics
@@ -474,9 +473,8 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Private Sub Solver2(ByVal mh As Integer, ByVal nx As Integer)
 
-        Dim str1, str0, Str2 As String
-        Dim i, j, k, k1, j0, kk As Integer
-        Dim ii As Integer
+        Dim str1, str0 As String
+        Dim j, k, k1, j0, kk As Integer
         Dim ci As Double
         Dim g As System.Drawing.Graphics
         g = PictureBox2.CreateGraphics
@@ -513,8 +511,8 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Private Sub Solver2D(ByVal mh As Integer, ByVal k1 As Integer, ByVal k2 As Integer)
 
-        Dim str1, str0, Str2 As String
-        Dim i, j, k, k0, j0, ii As Integer
+        Dim str1, str0 As String
+        Dim i, j, k, k0, j0 As Integer
         Dim c0 As Double
         Dim g As System.Drawing.Graphics
         g = PictureBox2.CreateGraphics
@@ -550,8 +548,8 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Private Sub Solver2SD(ByVal mh As Integer, ByVal k1 As Integer, ByVal k2 As Integer)
 
-        Dim str1, str0, Str2 As String
-        Dim i, j, k, k0, j0, ii As Integer
+        Dim str1, str0 As String
+        Dim i, j, k, k0, j0 As Integer
         Dim c0 As Double
         Dim g As System.Drawing.Graphics
         g = PictureBox2.CreateGraphics
@@ -590,7 +588,7 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Private Sub Store(ByVal mh As Integer)
 
-        Dim mi, k, m, i0, j0, ii, ns As Integer
+        Dim mi, k, m, i0, j0, ns As Integer
 
         If KindElem = 0 Then ns = 20
         For k = 1 To Nvf
@@ -644,7 +642,7 @@ Store30:
     ''' </summary>
     Private Sub Store2D(ByVal mh As Integer, ByVal nbase As Integer, ByVal i1 As Integer, ByVal i2 As Integer)
 
-        Dim i, j, k, k0, k1, i0, j0, ii, ns As Integer
+        Dim i, j, k0, k1, i0, j0, ii, ns As Integer
 
         If KindElem = 0 Then ns = 20
         k0 = nbase + i1
@@ -669,7 +667,7 @@ Store200:
     ''' </summary>
     Private Sub StoreD(ByVal mh As Integer, ByVal nbase As Integer, ByVal i1 As Integer, ByVal i2 As Integer)
 
-        Dim mi, k, m, i0, j0, ii, ns As Integer
+        Dim mi, k, m, i0, j0, ns As Integer
         Dim k0, k1, i00, j00 As Integer
 
         If KindElem = 0 Then ns = 20
@@ -713,29 +711,20 @@ Store40:
     Private Sub StressCalc()
 
         Dim str1 As String
-        Dim str0, Str2 As String
+        Dim str0 As String
 
         Dim cgd() As Double
         Dim cyv() As Double
         Dim GD() As Double
         Dim YV() As Double
-        Dim cvv As Double
-        Dim cgv As Double
-        Dim cgu As Double
         '//Liquid
-        Dim HeatGen As Single
-        Dim ConstTemp As Single
-        Dim EMaxC As Single
-        Dim Kpower As Integer
         Dim ii, le As Integer
-        Dim i, j, k, jg, kg, iv As Integer
+        Dim i, j, k, iv As Integer
         Dim jj, kk, kx, ky, k0 As Integer
-        Dim p0 As Double
-        Dim ns, nb, kt, kj, ko As Integer
-        Dim gd0, yv0, gj, yj, gk, yk As Double
+        Dim ns, nb, kt As Integer
+        Dim yj As Double
         Dim xj, zj, eg, hy, gd1, ee, Tx As Double
         Dim Trr, gdsum, yvsum As Double
-        Dim v0 As Double
         Dim vx() As Single
 
         ReDim cgd(Npoint)
@@ -870,16 +859,13 @@ Store40:
         Dim mi, mj, kj, jj, kk, ii As Integer
         Dim i, j As Integer
         Dim nn As Integer
-        Dim gg, dd As Double
-        Dim s0 As Double
-        Dim ns, nb, nwk, nbb, nfix As Integer
-        Dim yv0, vgu, vj, vk, dt1, dt2 As Double
-        Dim dx2, dy2, dz2, DD0, uj, DDL0 As Double
+        Dim dd As Double
+        Dim nwk, nbb As Integer
+        Dim vgu, vj As Double
+        Dim uj, DDL0 As Double
         Dim h0, gdd, f0 As Double
         Dim gd0 As Double
         Dim ss, tt, uu, grad As Double
-        Dim str0, Str2 As String
-        Dim str1 As String
         Dim fleft As Double
 
         If KindElem = 0 Then
