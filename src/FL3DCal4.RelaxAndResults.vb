@@ -436,9 +436,7 @@ j1:
         txs = "解析種類（0:定常、1:非定常）," & Str(Mstat)
         SwK.WriteLine(txs)
         If Mstat > 0 Then
-            Dim qtx As String = "計算打切り時間"
-            Dim ttx As String = "出力時間メッシュ数"
-            txs = qtx & "," & Str(TimeMax) & "," & ttx & "," & Str(Ntime)
+            txs = "計算打切り時間," & Str(TimeMax) & ",出力時間メッシュ数," & Str(Ntime)
             SwK.WriteLine(txs)
             txs = "計算時間間隔の初期値," & Str(DtimeInit)
             SwK.WriteLine(txs)
@@ -493,17 +491,14 @@ j1:
     End Sub
     '*** 結果ファイル１(U) ***
     Private Sub ResFile1UAI()
-        Dim txs, txt As String
+        Dim txs As String
         Dim fnt As String = ""
         FileName(Fm, fnt)
-        Dim fna As String = fnt & "AI.rep"
         ' SwK2 stays open for ResFile2UAI and ResFile3UAi, so this must run first.
-        SwK2 = New StreamWriter(fna)
-        txt = "＜＜バックプロパゲーションの計算結果＞＞"
-        SwK2.WriteLine(txt)
+        SwK2 = New StreamWriter(fnt & "AI.rep")
+        SwK2.WriteLine("＜＜バックプロパゲーションの計算結果＞＞")
         SwK2.WriteLine(Title)
-        txt = "［入力データファイル］"
-        txs = txt & "," & Fm
+        txs = "［入力データファイル］," & Fm
         SwK2.WriteLine(txs)
         txs = "学習データの個数,  " & Str(Ndata)
         SwK2.WriteLine(txs)
@@ -691,7 +686,6 @@ j1:
     Private Sub ResFile3UAi()
         Dim txs As String
         Dim i, j As Integer
-        Dim tx3 As Single
         txs = "データNo.、各入力値、出力値、学習値"
         SwK2.WriteLine(txs)
         For i = 1 To Ndata
@@ -701,8 +695,7 @@ j1:
             Next j
             txs = txs & ",  " & Str(TfZ(i))
             ' Columns are the inputs, the target TfZ(i), then the network output from Forward(i).
-            tx3 = Forward(i)
-            txs = txs & ",    " & Str(tx3)
+            txs = txs & ",    " & Str(Forward(i))
             SwK2.WriteLine(txs)
         Next i
         SwK2.WriteLine("-----------------------------------------------")
