@@ -492,10 +492,10 @@ j1:
     '*** 結果ファイル１(U) ***
     Private Sub ResFile1UAI()
         Dim txs As String
-        Dim fnt As String = ""
-        FileName(Fm, fnt)
+        Dim Fname As String = ""
+        FileName(Fm, Fname)
         ' SwK2 stays open for ResFile2UAI and ResFile3UAi, so this must run first.
-        SwK2 = New StreamWriter(fnt & "AI.rep")
+        SwK2 = New StreamWriter(Fname & "AI.rep")
         SwK2.WriteLine("＜＜バックプロパゲーションの計算結果＞＞")
         SwK2.WriteLine(Title)
         txs = "［入力データファイル］," & Fm
