@@ -251,7 +251,6 @@ Public Class FL3DVol
         '
         '   入力ファイル指定
         '
-        Dim Buf As String
         Dim Fname As String = ""
 
         ' The FileOk handlers set this to 1, so a cancelled dialog leaves it at 0 and the paths
@@ -268,8 +267,7 @@ Public Class FL3DVol
             If (Fm <> "") Then
                 Call FileName(Fm, Fname)
                 ' The default report name is the derived name plus "-Vol.rep".
-                Buf = Fname & "-Vol.rep"
-                Fz = Buf
+                Fz = Fname & "-Vol.rep"
                 TextBox2.Text = Fz
             End If
         End If
@@ -284,8 +282,7 @@ Public Class FL3DVol
 
         If (Fm <> "") Then
             Call FileName(Fm, Fname)
-            Buf = Fname & "-Vol.rep"
-            Fz = Buf
+            Fz = Fname & "-Vol.rep"
         End If
 
         KfileOK = 0
