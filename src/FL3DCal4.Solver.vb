@@ -865,7 +865,7 @@ Store40:
         Dim uj, DDL0 As Double
         Dim h0, gdd, f0 As Double
         Dim gd0 As Double
-        Dim ss, tt, uu, grad As Double
+        Dim ss, tt, uu, Tx As Double
         Dim fleft As Double
 
         If KindElem = 0 Then
@@ -911,8 +911,8 @@ Store40:
 
                             dd = Rmyu
                             If Kvisc > 0 Then
-                                grad = TG(nn)
-                                ViscEqua(dd, f0, grad)
+                                Tx = TG(nn)
+                                ViscEqua(dd, f0, Tx)
                             End If
                             h0 = gdd * WeightG(jj) * WeightG(kk) * WeightG(ii)
                             ' The source per point is viscosity times bf from ShearRate, so it

@@ -17,7 +17,7 @@ Partial Public Class FL3DCal4
         'Temperature Analysis in Flow analysis  Dinamic Solver Algorisum
         Dim i, k1, a1, a2, nh, j, kh, jp, mm, ku, k, [Let], n1, n2, n3, ks, ke, mx, nl, nx As Integer
         Dim kr, ksr, ker, kex, kmin, kmax, nf, np, ii As Integer
-        Dim disx, disy, disz, area, dndx, dndy, dndz, area0, dmax, yshear, vy, vy0, anx, aaa As Double
+        Dim disx, disy, disz, area, dndx, dndy, Tx, area0, dmax, yshear, vy, vy0, anx, aaa As Double
         Dim [me], nodeh, nayh As Integer
         Dim bbk(FL3DCom.Npoint) As Double
         'between point coeficient pointer
@@ -134,8 +134,8 @@ Partial Public Class FL3DCal4
                                         vy0 = FL3DCom.Rmyu
                                         If FL3DCom.Kvisc > 0 Then
                                             'theory viscosity
-                                            dndz = FL3DCom.TG([me])
-                                            FL3DCom.ViscEqua(vy0, dmax, dndz)
+                                            Tx = FL3DCom.TG([me])
+                                            FL3DCom.ViscEqua(vy0, dmax, Tx)
                                         End If
                                         ' area change to jacob=area
                                         area0 = area * FL3DCom.WeightG(i) * FL3DCom.WeightG(j) * FL3DCom.WeightG(kh)
@@ -253,7 +253,7 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Private Sub TempAnalysisT(ByRef ierror As Integer, ByVal mbht As Integer)
         Dim k, k1, i, k2, j, kh, mm, nodeh As Integer
-        Dim diss, disy, disz, area, dndx, dndy, jx, dmax, yshear, vy, vy0, dndz, denc, anx As Double 'V6.26A
+        Dim diss, disy, disz, area, dndx, dndy, jx, dmax, yshear, vy, vy0, Tx, denc, anx As Double 'V6.26A
         Dim [Let], nl As Integer
         Dim rf, re As Double
         Dim nayh As Integer = 0
@@ -302,8 +302,8 @@ Partial Public Class FL3DCal4
                             vy0 = FL3DCom.Rmyu
                             If FL3DCom.Kvisc > 0 Then
                                 'Viscoty temperature
-                                dndz = FL3DCom.TG(nl)
-                                FL3DCom.ViscEqua(vy0, dmax, dndz)
+                                Tx = FL3DCom.TG(nl)
+                                FL3DCom.ViscEqua(vy0, dmax, Tx)
                             End If
                             'change area area=jx=w*|J|
                             jx = area * FL3DCom.WeightG(i) * FL3DCom.WeightG(j) * FL3DCom.WeightG(kh)
@@ -401,7 +401,7 @@ Partial Public Class FL3DCal4
         'Temperature Analysis in Flow analysis  Dinamic Solver Algorisum
         Dim i, k1, a1, a2, nh, j, kh, jp, mm, ku, k, [Let], n1, n2, n3, ks, ke, mx, nl, nx As Integer
         Dim kr, ksr, ker, kex, kmin, kmax, nf, np, ii As Integer
-        Dim disx, disy, disz, area, dndx, dndy, dndz, area0, dmax, yshear, vy, vy0, anx, denc, aux As Double 'V6.26A
+        Dim disx, disy, disz, area, dndx, dndy, Tx, area0, dmax, yshear, vy, vy0, anx, denc, aux As Double 'V6.26A
         Dim [me], nodeh, nayh As Integer
         Dim bbk(FL3DCom.Npoint) As Double
         'between point coeficient pointer
@@ -503,8 +503,8 @@ Partial Public Class FL3DCal4
                                         vy0 = FL3DCom.Rmyu
                                         If FL3DCom.Kvisc > 0 Then
                                             'theory viscosity
-                                            dndz = FL3DCom.TG([me])
-                                            FL3DCom.ViscEqua(vy0, dmax, dndz)
+                                            Tx = FL3DCom.TG([me])
+                                            FL3DCom.ViscEqua(vy0, dmax, Tx)
                                         End If
                                         ' area change to jacob=area
                                         area0 = area * FL3DCom.WeightG(i) * FL3DCom.WeightG(j) * FL3DCom.WeightG(kh)
