@@ -57,7 +57,8 @@ Public Class FL3DMenu
 
         Call DataStoreCheck(Kstore)
         ' A Kstore of 7 from DataStoreCheck cancels the action; any other value lets it go on. The
-        ' same test guards every solver, post-processing, load, X3D and exit entry.
+        ' same test guards every solver and post-processing entry and the volume, file load,
+        ' recent file, merge, X3D and exit entries; the inlet velocity reading (MenuVelE) has none.
         If Kstore = 7 Then Exit Sub
 
         ' The Kreverse and Mstat pair selects the run: 0/0 is steady, 0/1 is unsteady and 1/0 is
