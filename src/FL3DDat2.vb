@@ -36,7 +36,7 @@ Public Class FL3DDat2
     Private Sub ADatDisp()
 
         '-->2002.05.21
-        Dim i, ii As Integer
+        Dim i As Integer
 
         Dim DtA As New DataTable()
 
@@ -89,8 +89,8 @@ Public Class FL3DDat2
     '*   速度ポテンシャル固定・速度・圧力固定節点データの入力用
     '***********************************************************
     Private Sub BDatDisp()
-        Dim str1, str2, strP As String
-        Dim i, j, jj, k As Integer
+        Dim str1, str2 As String
+        Dim i, j, k As Integer
 
         Dim DtB As New DataTable()
 
@@ -173,8 +173,7 @@ Public Class FL3DDat2
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
     End Sub
     Private Sub BDatStore()
-        Dim i, j, je, jj, k, ii As Integer
-        Dim str1, str2 As String
+        Dim i, j, je, k, ii As Integer
 
         je = 0                                        '2004,03,02
         For i = 1 To NboundP
@@ -244,7 +243,7 @@ Public Class FL3DDat2
     Private Sub BSDatDisp()
 
         '-->2002.05.21
-        Dim i, jj As Integer
+        Dim i As Integer
 
         Dim str1, str2, strP As String
         Dim j, k As Integer
@@ -328,8 +327,7 @@ Public Class FL3DDat2
 
     End Sub
     Private Sub BSDatStore()
-        Dim i, j, jj, je, k, kk As Integer
-        Dim strx As String
+        Dim i, j, je, k, kk As Integer
 
         je = 0
         For i = 1 To NboundS
@@ -443,7 +441,7 @@ Public Class FL3DDat2
     Private Sub CancelTreat()
         ' Undoes the last paste by parsing DataBuf back into the arrays and rebuilding the grid.
         ' Rows are restored up to the current item count of the stage.
-        Dim i, j, k, jj, kk, Nline, Kend As Integer
+        Dim i, j, k, kk, Nline As Integer
 
         ' Undo is accepted only on the stage of the last paste, because DataBuf's columns follow
         ' that stage's grid layout.
@@ -567,7 +565,7 @@ Public Class FL3DDat2
         ' Ndim of each line, and kind 1 fills TempInit from field 5; field 0 is not read. The
         ' block must have at least Npoint lines after its header.
         Dim rs As StreamReader
-        Dim i, j, k, kx, ky As Integer
+        Dim i, j, k As Integer
         Dim Split() As String
 
         rs = New StreamReader(fxx)
@@ -744,7 +742,7 @@ Public Class FL3DDat2
     Private Sub FluxDatDisp()
 
         '-->2002.05.21
-        Dim strs, strx As String
+        Dim strx As String
         Dim i, j As Integer
 
         Dim DtF As New DataTable()
@@ -800,7 +798,7 @@ Public Class FL3DDat2
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
     End Sub
     Private Sub FluxDatStore()
-        Dim i, j, je, jj, k As Integer
+        Dim i, j, je As Integer
 
         je = 0
         For i = 1 To Nflux
@@ -853,7 +851,7 @@ Public Class FL3DDat2
     '*   セル貼り付け
     '***********************************************************
     Private Sub PasteTreat()
-        Dim i, j, jl, k, ktime, kk, kc, Nline, Kend, Nrow, NRowTotal, NColTotal, ic, jr, kr As Integer
+        Dim j, jl, k, kk, kc, Nline, NRowTotal, NColTotal, ic, jr, kr As Integer
         Dim ss(), s() As String
         Dim Separator1() As Char = {Chr(13)}
         Dim Separator2() As Char = {Chr(9), ","c}
@@ -1201,7 +1199,7 @@ Public Class FL3DDat2
     '*   節点座標データの入力
     '***********************************************************
     Private Sub PDatDisp()
-        Dim i, ii As Integer
+        Dim i As Integer
 
 
         '-->2002.05.21
@@ -1357,7 +1355,7 @@ Public Class FL3DDat2
     '*   温度初期条件入力
     '***********************************************************
     Private Sub TinitDisp()
-        Dim i, ii, j, jj, k As Integer
+        Dim i, j, jj, k As Integer
         Dim nodeF(8) As Integer, Kend, Nrow As Integer
 
         '-->2002.05.21
@@ -1392,8 +1390,6 @@ Public Class FL3DDat2
         End If
 
         If NBtempS > 0 Then
-            Dim node As Integer
-
             For i = 1 To NBtempS
                 j = KsurfTrest(i, 1)
                 jj = KsurfTrest(i, 2)
@@ -1425,7 +1421,7 @@ Public Class FL3DDat2
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
     End Sub
     Private Sub TinitStore()
-        Dim i, ii As Integer
+        Dim i As Integer
 
         '-->2002.05.24
         For i = 1 To Npoint
@@ -1479,7 +1475,7 @@ Public Class FL3DDat2
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
     End Sub
     Private Sub TSDatStore()
-        Dim i, j, jj, je, k As Integer
+        Dim i, j, je, k As Integer
 
         je = 0                                        '2004,03,02
         For i = 1 To NBtempS
@@ -1533,8 +1529,7 @@ Public Class FL3DDat2
     '*   速度・圧力初期条件入力用
     '***********************************************************
     Private Sub VinitDisp()
-        Dim strx, str1 As String
-        Dim i, j, jj, k, Nrow, Kend As Integer
+        Dim i, j, jj, Nrow, Kend As Integer
         Dim Value As Single
         Dim nodeF(8) As Integer
 
@@ -1579,8 +1574,6 @@ Public Class FL3DDat2
         ' SurfaceSet, nodeF(1) to nodeF(Kend) are used as the face's node numbers. With KindElem
         ' other than 0, Kend stays 0 and faces set nothing.
         If NboundS > 0 Then
-            Dim node As Integer
-
             For i = 1 To NboundS
                 j = KsurfRest(i, 1)
                 jj = KsurfRest(i, 2)
