@@ -72,8 +72,8 @@ Public Class FL3DDat4
             Exit Function
         End If
 
-        CC = ff.ReadLine.Split(",") 'バージョン名
-        KK = CC(1) '要素名(0:四面体)
+        CC = ff.ReadLine.Split(",") '要素種類
+        KK = CC(1) '要素種類(0:20節点六面体)
         ff.ReadLine() '要素名
         If KK <> KindElem Then
             MsgBox("要素種類が異なります！", , "データエラー")
@@ -83,7 +83,7 @@ Public Class FL3DDat4
         End If
 
         If KindElem = 0 Then
-            NMM = 20  '四面体要素
+            NMM = 20  '20節点六面体要素
             aa = "要素データ (要素番号、20節点番号)"
         End If
         CC = ff.ReadLine.Split(",") '解析モード名
