@@ -138,8 +138,8 @@ Public Class FL3DDat2
                         str1 = "P拘束"
                         str2 = "P値"
                 End Select
-                DtB.Columns.Add(New DataColumn(str1, GetType(System.String)))     '速度Ｘ方向の拘束
-                DtB.Columns.Add(New DataColumn(str2, GetType(System.String)))     '速度Ｘ方向の値
+                DtB.Columns.Add(New DataColumn(str1, GetType(System.String)))     '成分jの拘束
+                DtB.Columns.Add(New DataColumn(str2, GetType(System.String)))     '成分jの値
             Next
         End If
 
@@ -293,8 +293,8 @@ Public Class FL3DDat2
                         str1 = "P拘束"
                         str2 = "P値"
                 End Select
-                DtBS.Columns.Add(New DataColumn(str1, GetType(System.String)))     '速度Ｘ方向の拘束
-                DtBS.Columns.Add(New DataColumn(str2, GetType(System.String)))     '速度Ｘ方向の値
+                DtBS.Columns.Add(New DataColumn(str1, GetType(System.String)))     '成分jの拘束
+                DtBS.Columns.Add(New DataColumn(str2, GetType(System.String)))     '成分jの値
             Next
         End If
 
