@@ -919,17 +919,13 @@ Public Class FL3DDat9
         Dim rlenmz As Single
         Dim pmaxB(3), pminB(3), pmaxS(3), pminS(3) As Single
         Dim k, m As Integer
-        Dim dx1 As Single
         Dim x1max As Single
         Dim x1min As Single
-        Dim dx2 As Single
         Dim x2max As Single
         Dim x2min As Single
         Dim xmax As Single
         Dim ymax As Single
-        Dim dy As Single
         Dim dr As Single
-        Dim rx As Single
 
         FL3DCom.Fm = TextBox1.Text
         FL3DCom.Fadd = TextBox2.Text
@@ -1060,13 +1056,9 @@ Public Class FL3DDat9
         Next
 
         Dim g2 As Graphics = PictureBox1.CreateGraphics()
-        dx1 = g2.DpiX
-        dx2 = g2.DpiY
-        ' The bounds come from the Paint handlers. Both boxes are 360 by 270, so rx = 320 and dy =
-        ' 230 whichever box painted last.
-        rx = FL3DCom.Xupper - FL3DCom.Xlower
-        dy = FL3DCom.Yupper - FL3DCom.Ylower
-        Call FL3DCom.DrawScale(dx1, dx2, rx, dy, FL3DCom.XaxisMin, xmax, FL3DCom.YaxisMin, ymax)
+        ' The bounds come from the Paint handlers. Both boxes are 360 by 270, so the drawing area
+        ' is 320 by 230 whichever box painted last.
+        Call FL3DCom.DrawScale(g2.DpiX, g2.DpiY, FL3DCom.Xupper - FL3DCom.Xlower, FL3DCom.Yupper - FL3DCom.Ylower, FL3DCom.XaxisMin, xmax, FL3DCom.YaxisMin, ymax)
         g2.Dispose()
         '
         Try
