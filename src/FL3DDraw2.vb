@@ -1651,7 +1651,7 @@ Public Class FL3DDraw2
     '-----------------------------------------------------------------------
     Private Sub FL3DDraw2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '
-        Dim n1 As String
+        Dim str0 As String
         '
         If IncVisc = 0 Then
             If KDrawDatMod = 0 Then
@@ -1709,8 +1709,8 @@ Public Class FL3DDraw2
                         Call BDatDispS()  '   速度固定の節点の入力
                     Case 2
                         Label1.Text = "速度・圧力固定の面の入力"
-                        n1 = "［拘束値］0：固定しない、 1：固定する、-1：固定する"
-                        Label2.Text = n1 + "（強制非壁面、速度固定のみ）"
+                        str0 = "［拘束値］0：固定しない、 1：固定する、-1：固定する"
+                        Label2.Text = str0 + "（強制非壁面、速度固定のみ）"
                         Call BDatDispS()  '   速度固定の面の入力
                     Case 3
                         Label1.Text = "温度固定の節点の入力"
