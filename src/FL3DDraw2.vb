@@ -401,8 +401,8 @@ Public Class FL3DDraw2
         '  ****  データ選択要素の境界有無チェック
         '
         If KindElem = 0 Then
-            ' Only the first NPmd slots of KsurfPoint are compared. NPmd stays 0 unless KindElem =
-            ' 0, and then no entry matches and Ndata is 0.
+            ' Only the first NPmd slots of KsurfPoint are compared. For other KindElem NPmd stays
+            ' 0, so no entry matches and Ndata is 0.
             NPmd = 8
             Call SurfaceSet(KmouseElem, KmouseSurf, KsurfPoint)
         End If
@@ -1795,7 +1795,7 @@ Public Class FL3DDraw2
                 ' gives 0.
                 Temp = Val(str)
                 Dim NstP, NTrestPb(), Nadd As Integer, TempFixPb() As Single
-                ' Nadd stays 0 unless KindElem = 0. In that case nothing is appended, but the
+                ' Nadd stays 0 unless KindElem = 0. With Nadd = 0 nothing is appended, but the
                 ' duplicate check still runs and the window closes.
                 If KindElem = 0 Then Nadd = 20
                 NstP = NBtempP
