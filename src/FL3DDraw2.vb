@@ -401,8 +401,8 @@ Public Class FL3DDraw2
         '  ****  データ選択要素の境界有無チェック
         '
         If KindElem = 0 Then
-            ' Only the first NPmd slots of KsurfPoint are compared. NPmd stays 0 unless KindElem =
-            ' 0, and then no entry matches and Ndata is 0.
+            ' Only the first NPmd slots of KsurfPoint are compared. For other KindElem NPmd stays
+            ' 0, so no entry matches and Ndata is 0.
             NPmd = 8
             Call SurfaceSet(KmouseElem, KmouseSurf, KsurfPoint)
         End If
@@ -1651,7 +1651,7 @@ Public Class FL3DDraw2
     '-----------------------------------------------------------------------
     Private Sub FL3DDraw2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '
-        Dim n1 As String
+        Dim str0 As String
         '
         If IncVisc = 0 Then
             If KDrawDatMod = 0 Then
@@ -1709,8 +1709,8 @@ Public Class FL3DDraw2
                         Call BDatDispS()  '   速度固定の節点の入力
                     Case 2
                         Label1.Text = "速度・圧力固定の面の入力"
-                        n1 = "［拘束値］0：固定しない、 1：固定する、-1：固定する"
-                        Label2.Text = n1 + "（強制非壁面、速度固定のみ）"
+                        str0 = "［拘束値］0：固定しない、 1：固定する、-1：固定する"
+                        Label2.Text = str0 + "（強制非壁面、速度固定のみ）"
                         Call BDatDispS()  '   速度固定の面の入力
                     Case 3
                         Label1.Text = "温度固定の節点の入力"
@@ -1795,7 +1795,7 @@ Public Class FL3DDraw2
                 ' gives 0.
                 Temp = Val(str)
                 Dim NstP, NTrestPb(), Nadd As Integer, TempFixPb() As Single
-                ' Nadd stays 0 unless KindElem = 0. In that case nothing is appended, but the
+                ' Nadd stays 0 unless KindElem = 0. With Nadd = 0 nothing is appended, but the
                 ' duplicate check still runs and the window closes.
                 If KindElem = 0 Then Nadd = 20
                 NstP = NBtempP
