@@ -61,7 +61,7 @@ Public Class FL3DPost
     Private Sub ResDataKeyDispU()
 
         Dim str1 As String
-        Dim i, j, Nmax As Integer
+        Dim i, Nmax As Integer
 
         Dim fp As System.IO.StreamReader
         fp = New System.IO.StreamReader(Fy)
@@ -623,7 +623,7 @@ Public Class FL3DPost
         Dim fp As System.IO.StreamReader
         Dim fb As System.IO.StreamWriter
         Dim str1 As String
-        Dim i, j, k, ii, Nmax As Integer
+        Dim i, j, k, ii As Integer
         Dim dat1 As Single
         Dim strings() As String
 
@@ -838,7 +838,7 @@ Public Class FL3DPost
         Dim fp As System.IO.StreamReader
         Dim fb As System.IO.StreamWriter
         Dim str1 As String
-        Dim i, j, k, ii, Nmax As Integer
+        Dim i, j, k As Integer
         Dim dat1 As Single
         Dim strings() As String
 
@@ -1018,7 +1018,7 @@ Public Class FL3DPost
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim fp As System.IO.StreamReader
-        Dim str1, str9, fx As String
+        Dim str9, fx As String
         Dim i, Nkey As Integer
 
         str9 = ""
