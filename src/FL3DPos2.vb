@@ -17,7 +17,6 @@ Public Class FL3DPos2
     Private Sub CfileInputU(ByVal fxx As String, ByRef z1 As Single, ByRef z2 As Single)
         'ファイル データの読込（Result座標系なし用）
         Dim fs1 As String
-        Dim ss1 As String
         Dim sr1 As New StreamReader(fxx)
         Dim i, in1, nn1, ich As Integer
         Dim d1 As Single
@@ -26,15 +25,13 @@ Public Class FL3DPos2
         Do
             line = sr1.ReadLine
             If line Is Nothing Then ResultFileError(sr1, Me) : Exit Sub
-            ss1 = line
-            split = ss1.Split(","c)
+            split = line.Split(","c)
         Loop While split(0) <> "解析種類（0:定常、1:非定常）"
 
         Mstat = CInt(split(1))
         If Mstat > 0 Then
             line = sr1.ReadLine
-            ss1 = line
-            split = ss1.Split(","c)
+            split = line.Split(","c)
             TimeMax = CSng(split(1))
             Ntime = CInt(split(3))
         End If
