@@ -180,7 +180,7 @@ Public Class FL3DPos7
 
     Private Sub DispDraw(ByVal gr As Graphics)
         'ベクトル矢印表示
-        Dim Nmmax, N, Nk, K1, K2 As Integer
+        Dim Nmmax, N, Nk, K1 As Integer
         Dim L2 As Single
         Dim C102, Airyoko, Theta1 As Single
         Dim Xx1, Xx2, Xx3, Yy1, Yy2, Yy3, Rz3, Dx As Single
@@ -267,7 +267,7 @@ Public Class FL3DPos7
 
     Private Sub DrawExecute(ByRef gr As Graphics)
         '作画の実行
-        Dim K, N, Nv, Mk, K5 As Integer
+        Dim K, Nv, Mk, K5 As Integer
         Dim DispMag, DeltaMax, VecMax, REx, RlenX As Single
         Dim Titlex, LabX As String
         Dim ScalX, ScalY As Single
@@ -427,7 +427,7 @@ Public Class FL3DPos7
     ''' </summary>
     Private Sub DrawExecute2(ByRef gr As Graphics)
         '作画の実行（スライドショー用）
-        Dim K, N, Nv, Mk As Integer
+        Dim N, Nv As Integer
         Dim VecMax, REx, DeltaMax As Single
         Dim LabX As String
         Dim drawFont2 As New Font("ＭＳ ゴシック", 10, FontStyle.Bold)
@@ -651,7 +651,6 @@ Public Class FL3DPos7
         '要素の表示
         Dim Nn, K, N, Nm, Nk, Nz, Nse, Nm1, Nm2 As Integer
         Dim Xpoint, Ypoint, XX0, YY0 As Single
-        Dim Nmmax As Integer
         Dim Nsemax As Integer
         Dim Npmax As Integer
         If KindElem = 0 Then
@@ -827,7 +826,7 @@ Public Class FL3DPos7
     Private Sub TmatAcalc(ByVal kind As Integer)
         '変換Aのための座標変換行列Aを求める
         Dim K1, K2, K8 As Integer
-        Dim TmatAx(4, 4), TmatAr, Tmat33 As Single
+        Dim TmatAx(4, 4), Tmat33 As Single
         If kind = 0 Then
             'kind=0:TransMat→TmatA
             For K1 = 1 To 4
@@ -897,8 +896,6 @@ Public Class FL3DPos7
     End Sub
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
-        Dim K7 As Integer
-        Dim Maxscreen As Rectangle
         If Kscreen = 0 Then
             Kscreen = 1
         Else
@@ -1041,7 +1038,6 @@ Public Class FL3DPos7
         Dim Fao, Fx2 As String
         Fao = ""
         Fx2 = ""
-        Dim GR7 As Graphics
         Dim Pic As Bitmap = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Dim Gr01 As Graphics = Graphics.FromImage(Pic)
         If Fx = "" Then
@@ -1105,7 +1101,6 @@ Public Class FL3DPos7
 
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
         '領域表示
-        Dim kx As Integer
         If e.Button = Windows.Forms.MouseButtons.Left Then      'マウスの左ボタンが押された
             If KeyShift > 0 Then
                 ' Presses on the border pixels of the picture box are ignored.
@@ -1368,7 +1363,6 @@ Public Class FL3DPos7
     End Sub
 
     Private Sub FL3DPos7_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim Vx As Single
         ' Arrays are sized to Npoint and index 0 is unused. Tfp must be sized before CfileInp2
         ' fills it with the time mesh Ktime chosen in FL3DPos5.
         ReDim Xmodel2(Npoint), Ymodel2(Npoint), Zmodel2(Npoint)
