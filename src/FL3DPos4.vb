@@ -1256,12 +1256,9 @@ Public Class FL3DPos4
     ''' </summary>
     Private Sub NodeCheck(ByVal ksb As Integer, ByVal kb As Integer, ByRef kh As Integer)
 
-        Dim k As Integer
-
         kh = 0
-        k = ksb
 
-        Select Case k
+        Select Case ksb
             Case 1
                 If kb = 1 Or kb = 2 Then kh = 1
             Case 2
@@ -1278,11 +1275,7 @@ Public Class FL3DPos4
     ''' </summary>
     Private Sub OtherNode(ByVal ksb As Integer, ByVal kc As Integer, ByRef kx As Integer)
 
-        Dim k As Integer
-
-        k = ksb
-
-        Select Case k
+        Select Case ksb
             Case 1
                 If kc = 1 Then
                     kx = 2
@@ -1709,9 +1702,7 @@ Public Class FL3DPos4
                 + date2.Second
         td2 = td2 + 0.001 * date2.Millisecond
 
-        Dim tdiff As Single
-        tdiff = td2 - td1
-        Return tdiff
+        Return td2 - td1
     End Function
 
     ''' <summary>
