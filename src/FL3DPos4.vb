@@ -2281,9 +2281,9 @@ Public Class FL3DPos4
 
                         If Ymouse(1) + Ymouse(2) < PictureBox1.Height Then
                             If ss < PictureBox1.Width Then
-                                jp = 2                                                   '1象限
+                                jp = 2                                                   '2象限
                             Else
-                                jp = 1                                                   '2象限
+                                jp = 1                                                   '1象限
                             End If
                         Else
                             If ss < PictureBox1.Width Then

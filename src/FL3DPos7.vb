@@ -10,7 +10,7 @@ Public Class FL3DPos7
     Dim LabBuf As String                    'ラベル表示用
 
     Dim InitFlag As Integer                 'Form_Load時の初期設定済フラグ（0:未設定、2:設定済）
-    Dim Kbackward As Integer                '戻り処理フラグ（0:未実行、1:実行中）
+    Dim Kbackward As Integer                '戻り処理フラグ（0:未実行、-1:実行中）
     Dim KeyShift As Integer                 'Shiftキーの操作フラグ（0:未操作、1:操作中）
     Dim KfileOK As Integer                  'FileDialogののOKフラグ（0:未実行、1:OK終了）
     Dim KindRot As Integer                  '回転を指示する場合の指定モード（0:未実行－鉛直方向軸の回転、1:全方向を対象）
