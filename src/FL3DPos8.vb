@@ -1102,7 +1102,7 @@ Public Class FL3DPos8
         '点Vpから面SURに下した垂線の足Qの値を求める
 
         Dim ihen As Integer
-        Dim sumA, sumq, QSN As Single
+        Dim sumA, sumq As Single
 
         ' snbuf must be unit length. sumq is then the signed distance of vabuf from the plane
         ' through abuf with normal snbuf, and vpbuf = vabuf − sumq·snbuf on either side. Example:
@@ -1118,9 +1118,8 @@ Public Class FL3DPos8
         Next ihen
         sumq = sumq + sumA
 
-        QSN = sumq
         For ihen = 1 To 3
-            vpbuf(ihen) = vabuf(ihen) - QSN * snbuf(ihen)
+            vpbuf(ihen) = vabuf(ihen) - sumq * snbuf(ihen)
         Next ihen
 
         sumq = 0.0#
