@@ -138,10 +138,10 @@ Public Class FL3DPos8
 
         ' Kbackward≠0 stops DrawExecute from writing this restored view back into history.
         Kbackward = -1
-        Dim Ksurf As Integer
+        Dim Kdrag As Integer
         ' This is the KmouseDrag value stored with the view being left. A drag-zoom view (1) is
         ' undone with a full recentre at 30°. Any other view keeps the current model coordinates.
-        Ksurf = KMDragStore(Nstore)
+        Kdrag = KMDragStore(Nstore)
 
         Nstore = Nstore - 1
         KE1 = KE1Store(Nstore)
@@ -160,7 +160,7 @@ Public Class FL3DPos8
         KmouseDrag = 0
 
         KindRot = 0
-        If Ksurf > 0 Then
+        If Kdrag > 0 Then
             InitFlag = 0
             ZRotate = 30.0
         Else
@@ -1290,7 +1290,7 @@ Public Class FL3DPos8
         Dim kEset1, ke, kE1b, kE2b As Integer
         Dim iwid2, ihei2 As Integer
         Dim jnf, inum As Integer
-        Dim worlk As Single
+        Dim xsum As Single
         Dim hnforce(3) As Single
         Dim dsuml As Single
 
@@ -1321,18 +1321,18 @@ Public Class FL3DPos8
                         Call TmatrixCalD(3.0 * ihei2 / 50.0, 0.0#, 0.0#, TransMat)
                         Call ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
                     Else
-                        ' worlk is twice the drag midpoint x. Comparing it with the width, and the
+                        ' xsum is twice the drag midpoint x. Comparing it with the width, and the
                         ' y sum with the height, picks the quadrant: 1 upper right, 2 upper left,
                         ' 3 lower left, 4 lower right.
-                        worlk = Xmouse(1) + Xmouse(2)
+                        xsum = Xmouse(1) + Xmouse(2)
                         If Ymouse(1) + Ymouse(2) < PictureBox1.Height Then
-                            If worlk < PictureBox1.Width Then
+                            If xsum < PictureBox1.Width Then
                                 KrotQuad = 2
                             Else
                                 KrotQuad = 1
                             End If
                         Else
-                            If worlk < PictureBox1.Width Then
+                            If xsum < PictureBox1.Width Then
                                 KrotQuad = 3
                             Else
                                 KrotQuad = 4
