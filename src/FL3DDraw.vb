@@ -90,10 +90,10 @@ Public Class FL3DDraw
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         '前の描画ボタンのクリック時の処理
-        Dim ke, Ksurf As Integer
+        Dim ke, Kdrag As Integer
         If Nstore <= 0 Then Return
         Kbackward = -1
-        Ksurf = KMDragStore(Nstore)
+        Kdrag = KMDragStore(Nstore)
         Nstore = Nstore - 1
         KE1 = KE1Store(Nstore)
         KE2 = KE2Store(Nstore)
@@ -106,7 +106,7 @@ Public Class FL3DDraw
         Next ke
         KmouseDrag = 0
         KindRot = 0
-        If Ksurf > 0 Then
+        If Kdrag > 0 Then
             InitFlag = 0
             ZRotate = 30.0
         Else
@@ -882,7 +882,7 @@ Public Class FL3DDraw
 
     Private Sub RotateExe()
         'Shift＋ドラッグによる回転（上下の帯：Z軸回り、左右の帯：X軸回り、その他：視線回り）
-        Dim xup1, xup2, yup1, yup2, iwid2, ihei2, Zangle, worlk As Single
+        Dim xup1, xup2, yup1, yup2, iwid2, ihei2, Zangle, xsum As Single
         Dim DispMat(4, 4) As Single
         Dim KrotQuad As Integer
         iwid2 = Xmouse(2) - Xmouse(1)
@@ -902,15 +902,15 @@ Public Class FL3DDraw
             Call TmatrixCalD(3.0 * ihei2 / 50.0, 0.0#, 0.0#, TransMat)
             Call ModelTrans(Npoint, Xmodel, Ymodel, Zmodel)
         Else
-            worlk = Xmouse(1) + Xmouse(2)
+            xsum = Xmouse(1) + Xmouse(2)
             If Ymouse(1) + Ymouse(2) < PictureBox1.Height Then
-                If worlk < PictureBox1.Width Then
+                If xsum < PictureBox1.Width Then
                     KrotQuad = 2
                 Else
                     KrotQuad = 1
                 End If
             Else
-                If worlk < PictureBox1.Width Then
+                If xsum < PictureBox1.Width Then
                     KrotQuad = 3
                 Else
                     KrotQuad = 4
