@@ -8,7 +8,7 @@ Partial Public Class FL3DCal4
 	''' </summary>
 	Sub CoefMatrixOrig(ByVal ie As Integer, ByVal kindvisc As Integer, ByVal mtg As Integer)
 		Dim iv, ja, ka As Integer
-		Dim IS_Renamed As Integer
+		Dim [IS] As Integer
 		Dim ip, k2, jp As Integer
 		Dim jq, kq, mq As Integer
 		Dim jv, lq As Integer
@@ -109,18 +109,18 @@ Partial Public Class FL3DCal4
 						For ka = 1 To 3
 							Select Case ka
 								Case 1
-									IS_Renamed = 2
+									[IS] = 2
 									CoefP = 2.0# * FL3DCom.Dst(jv)
 								Case 2
-									IS_Renamed = 3
+									[IS] = 3
 									CoefP = 2.0# * FL3DCom.Dtu(jv)
 								Case 3
-									IS_Renamed = 1
+									[IS] = 1
 									CoefP = 2.0# * FL3DCom.Dus(jv)
 							End Select
 							Sds = 0.0#
 							For ip = 1 To 3
-								Sds = Sds + FL3DCom.RinvJT(ip, ka) * FL3DCom.RinvJT(ip, IS_Renamed)
+								Sds = Sds + FL3DCom.RinvJT(ip, ka) * FL3DCom.RinvJT(ip, [IS])
 							Next 
 							SumC = SumC + CoefP * Sds
 						Next 
@@ -208,10 +208,10 @@ Partial Public Class FL3DCal4
 		' rows 9–12, so Ek is indexed up to 80. The Gauss counters are reused here only as
 		' indices.
 		For iv = 1 To 20
-			IS_Renamed = 4 * iv - 3
-			ip = IS_Renamed + 1
-			k2 = IS_Renamed + 2
-			jp = IS_Renamed + 3
+			[IS] = 4 * iv - 3
+			ip = [IS] + 1
+			k2 = [IS] + 2
+			jp = [IS] + 3
 			For jv = 1 To 20
 				nq = 4 * jv - 3
 				iq = nq + 1
@@ -219,9 +219,9 @@ Partial Public Class FL3DCal4
 				mq = nq + 3
                 ' Ek entries are assigned, not added, so this block must run after all Gauss
                 ' points have been summed.
-                Ek(IS_Renamed, nq) = Bkx(iv, jv) + Exx(iv, jv)
-                Ek(IS_Renamed, iq) = Exy(iv, jv)
-                Ek(IS_Renamed, jq) = Exz(iv, jv)
+                Ek([IS], nq) = Bkx(iv, jv) + Exx(iv, jv)
+                Ek([IS], iq) = Exy(iv, jv)
+                Ek([IS], jq) = Exz(iv, jv)
                 Ek(ip, nq) = Eyx(iv, jv)
                 Ek(ip, iq) = Bky(iv, jv) + Eyy(iv, jv)
                 Ek(ip, jq) = Eyz(iv, jv)
@@ -230,7 +230,7 @@ Partial Public Class FL3DCal4
                 Ek(k2, jq) = Bkz(iv, jv) + Ezz(iv, jv)
                 ' The fourth column of each velocity row block is the pressure coupling. The
                 ' fourth row of each node is the continuity equation.
-                Ek(IS_Renamed, mq) = Hx(iv, jv)
+                Ek([IS], mq) = Hx(iv, jv)
                 Ek(ip, mq) = Hy(iv, jv)
                 Ek(k2, mq) = Hz(iv, jv)
                 Ek(jp, nq) = Hsx(iv, jv)
@@ -247,7 +247,7 @@ Partial Public Class FL3DCal4
     ''' </summary>
     Sub CoefMatrixT(ByVal ie As Integer, ByVal kindvisc As Integer, ByVal mtg As Integer)
         Dim iv, ja, ka As Integer
-        Dim IS_Renamed As Integer
+        Dim [IS] As Integer
         Dim ip, k2, jp As Integer
         Dim jq, kq, mq As Integer
         Dim jv, lq As Integer
@@ -329,18 +329,18 @@ Partial Public Class FL3DCal4
                         For ka = 1 To 3
                             Select Case ka
                                 Case 1
-                                    IS_Renamed = 2
+                                    [IS] = 2
                                     CoefP = 2.0# * FL3DCom.Dst(jv)
                                 Case 2
-                                    IS_Renamed = 3
+                                    [IS] = 3
                                     CoefP = 2.0# * FL3DCom.Dtu(jv)
                                 Case 3
-                                    IS_Renamed = 1
+                                    [IS] = 1
                                     CoefP = 2.0# * FL3DCom.Dus(jv)
                             End Select
                             Sds = 0.0#
                             For ip = 1 To 3
-                                Sds = Sds + FL3DCom.RinvJT(ip, ka) * FL3DCom.RinvJT(ip, IS_Renamed)
+                                Sds = Sds + FL3DCom.RinvJT(ip, ka) * FL3DCom.RinvJT(ip, [IS])
                             Next
                             SumC = SumC + CoefP * Sds
                         Next
@@ -456,25 +456,25 @@ Partial Public Class FL3DCal4
         Next
 
         For iv = 1 To 20
-            IS_Renamed = 4 * iv - 3
-            ip = IS_Renamed + 1
-            k2 = IS_Renamed + 2
-            jp = IS_Renamed + 3
+            [IS] = 4 * iv - 3
+            ip = [IS] + 1
+            k2 = [IS] + 2
+            jp = [IS] + 3
             For jv = 1 To 20
                 nq = 4 * jv - 3
                 iq = nq + 1
                 jq = nq + 2
                 mq = nq + 3
-                Ek(IS_Renamed, nq) = Bkx(iv, jv) + Exx(iv, jv)
-                Ek(IS_Renamed, iq) = Exy(iv, jv)
-                Ek(IS_Renamed, jq) = Exz(iv, jv)
+                Ek([IS], nq) = Bkx(iv, jv) + Exx(iv, jv)
+                Ek([IS], iq) = Exy(iv, jv)
+                Ek([IS], jq) = Exz(iv, jv)
                 Ek(ip, nq) = Eyx(iv, jv)
                 Ek(ip, iq) = Bky(iv, jv) + Eyy(iv, jv)
                 Ek(ip, jq) = Eyz(iv, jv)
                 Ek(k2, nq) = Ezx(iv, jv)
                 Ek(k2, iq) = Ezy(iv, jv)
                 Ek(k2, jq) = Bkz(iv, jv) + Ezz(iv, jv)
-                Ek(IS_Renamed, mq) = Hx(iv, jv)
+                Ek([IS], mq) = Hx(iv, jv)
                 Ek(ip, mq) = Hy(iv, jv)
                 Ek(k2, mq) = Hz(iv, jv)
                 Ek(jp, nq) = Hsx(iv, jv)
@@ -565,7 +565,7 @@ Partial Public Class FL3DCal4
             ' Draws below 0.1 are rejected. The jump skips the counter, so exactly 50 accepted
             ' draws in [0.1, 1) are evaluated.
             VC2(1) = VB.Rnd()
-            If VC2(1) < 0.1 Then GoTo sk_Renamed
+            If VC2(1) < 0.1 Then GoTo sk
             RESULT = Evaluate(VC2)
             If iz = 1 Then
                 FLiq(1) = RESULT
@@ -579,7 +579,7 @@ Partial Public Class FL3DCal4
                 End If
             End If
             iz = iz + 1
-sk_Renamed:
+sk:
         Loop
         ' The best draw is scaled by Pmax(1), and the result is floored at 0.01.
         FL3DCom.Cratio = CRmax * Pmax(1)

@@ -692,7 +692,7 @@ Partial Public Class FL3DCal4
     ''' largest error is below EpsAI or after 10000 passes, with nothing telling which.
     ''' </summary>
     Private Sub Learning()
-        Dim Error_Renamed As Single
+        Dim ErrMax As Single
         Dim I As Integer
         Dim Count As Integer
         Dim NErrMax As Integer
@@ -706,18 +706,18 @@ Partial Public Class FL3DCal4
             'Forward
             ErrSample = 0
             Dim fvalue As Single
-            Error_Renamed = 0
+            ErrMax = 0
             For I = 1 To Ndata
                 fvalue = Forward(I)
                 OutLearn(I, fvalue)
                 MidLearn(I, fvalue)
                 ' ErrSample is one sample's absolute error, taken before that sample's update;
-                ' Error_Renamed keeps the maximum over the pass.
+                ' ErrMax keeps the maximum over the pass.
                 ErrSample = Math.Abs(fvalue - TfZ(I))
-                If ErrSample > Error_Renamed Then Error_Renamed = ErrSample
+                If ErrSample > ErrMax Then ErrMax = ErrSample
             Next
             Count = Count + 1
-        Loop Until Error_Renamed < EpsAI Or Count = NErrMax
+        Loop Until ErrMax < EpsAI Or Count = NErrMax
 
         '学習終了
     End Sub

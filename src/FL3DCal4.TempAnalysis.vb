@@ -1,11 +1,6 @@
 Partial Public Class FL3DCal4
     Inherits System.Windows.Forms.Form
 
-#Region "Decls07"
-    'calculation matrix
-
-#End Region
-
 #Region "TempiAnalysis"
     ''' <summary>
     ''' Steady heat equation solved in blocks of NxT rows, so Tk never holds all Npoint rows at
