@@ -1943,8 +1943,6 @@ Public Class FL3DPos4
     ''' slide buttons continue from the last step.
     ''' </summary>
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click              'スライド画面開始
-        Dim fonta As New Font("ＭＳ ゴシック", 9)
-        Dim brush1 As Brush = New SolidBrush(Color.Green)
 
         TimeWait = Val(TextBox5.Text)
         Button1.Enabled = False                   '測定時間短縮のために印刷ボタンOFF
@@ -2059,8 +2057,6 @@ Public Class FL3DPos4
     ''' a name from SfileName. The first file has no suffix, and the rest run from _0001 onward.
     ''' </summary>
     Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click              'ファイル保存開始
-        Dim fonta As New Font("ＭＳ ゴシック", 9)
-        Dim brush1 As Brush = New SolidBrush(Color.Green)
         Dim nimg, kt, kh As Integer
         Dim Fz As String = "", Fw As String = ""
 

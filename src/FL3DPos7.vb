@@ -928,8 +928,6 @@ Public Class FL3DPos7
         Dim AnalDate1, AnalDate2 As Date
         Dim fm1 As IO.StreamReader
         Dim GR6 As Graphics
-        Dim drawFont5 As New Font("ＭＳ ゴシック", 9)
-        Dim drawBrush5 As New SolidBrush(Color.Green)
         TimeWait = CSng(Val(TextBox7.Text))
         Button1.Enabled = False
         Button1.Visible = False
@@ -1033,8 +1031,6 @@ Public Class FL3DPos7
     Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         '保存開始
         Dim K8, Kh2, Knum As Integer
-        Dim drawFont5 As New Font("ＭＳ ゴシック", 9)
-        Dim drawBrush5 As New SolidBrush(Color.Green)
         Dim Fao, Fx2 As String
         Fao = ""
         Fx2 = ""
