@@ -1577,14 +1577,15 @@ Public Class FL3DPos8
             'マウスドラッグがある場合、又は外部の形状データの所要変更があれば、初期化を行って再描画
             If KmouseDchange = 0 And KDrawDatMod = 0 Then Exit Sub
 
-            ' With no pending change the event returns. A finished plane cut forces a full
-            ' recentre at 30°, and clearing KE3DCut(1) keeps it from repeating.
+            ' With no pending change the event returns.
             InitFlag = 2
             ZRotate = 0.0#
 
             KDrawDatMod = 0
 
         Else
+            ' A finished plane cut forces a full recentre at 30°, and clearing KE3DCut(1) keeps it
+            ' from repeating.
             InitFlag = 0
             ZRotate = 30.0
             KparamChange = 1
