@@ -380,7 +380,7 @@ j1:
             Loop While j <= 2
         Next i
     End Sub
-    '*** 残り時間 (Ｂ1 :残りの計算繰り返し回数）***
+    '*** 残り時間 (Ｂ1 :経過時間、rmesh :残りの計算繰り返し回数）***
     Private Sub ReqTime(ByVal crate As Single, ByVal rmesh As Single, ByVal b1 As Single)
         ' Text drawn through CreateGraphics is not retained and disappears on the next repaint of
         ' PictureBox1.
@@ -400,7 +400,7 @@ j1:
         End Using
         gra.Dispose()
     End Sub
-    '*** 残り時間 (Ｂ2 :残りの時間）***
+    '*** 残り時間 (Ｂ2 :時間メッシュ１つの計算時間、Ｂ1 :その時間幅）***
     Private Sub ReqTimeT(ByVal rmesh As Single, ByVal rmeshsum As Single, ByVal b1 As Double, ByVal b2 As Single)
         Dim gra As Graphics = PictureBox1.CreateGraphics()
         Dim NamX As String
